@@ -1,0 +1,382 @@
+''' <summary>
+''' Each method here only queues SerialTransactions on CommsTransList and sends nothing itself.
+''' </summary>
+Public Class ELRALIXProtocol97Plus
+    Inherits FTSerialProtocol
+
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
+    Protected Overrides Sub GetSerialSpecification(ByRef BaudRate As Integer, ByRef DataBits As Integer, ByRef StopBits As Integer, ByRef Parity As Integer)
+        ' Set the BSL TX Baud rate
+        BaudRate = 1954
+
+        ' Set Data bits
+        DataBits = 8
+
+        ' Set Stopbits
+        StopBits = 0
+
+        ' Set Parity
+        Parity = 2 ' Even (1 = odd)
+    End Sub
+
+    Public Overrides Sub DoSingleByteRead(ByRef ReadCommand As MemoryCommand)
+
+        ' Override the base function to deal with the way LT1s older protocols
+        ' handle O/S reads :
+
+        Dim LowCommandByte As Integer = ReadCommand.Address Mod 256
+        ' The final Mod 256 keeps the high byte in Byte range. The other methods have no Mod, so
+        ' there an address of 65536 or more overflows the Byte conversion.
+        Dim HighCommandByte As Integer = ((ReadCommand.Address - LowCommandByte) / 256) Mod 256
+        Dim LowByte As Byte = CType(LowCommandByte, Byte)
+        Dim HighByte As Byte = CType(HighCommandByte, Byte)
+
+        Dim NewTrans As New SerialTransaction
+
+        ' Deal with different command depending on area
+
+        If ReadCommand.Address < 4096 Then
+            ' Below 4096 (0x1000) reads use command 120. 0x1000 to 0x2FFF is the low byte map and
+            ' everything from 0x3000 up is the high byte map. Both of those use 117 and accept the
+            ' alternate sync reply.
+            NewTrans.SetParameters(New Byte() {120, HighByte, LowByte, 0}, New Integer() {-1, -1, +ReadCommand.Address}, New Byte() {HighByte, LowByte, 0}, 2, 500, False, 0)
+
+        ElseIf ReadCommand.Address >= 4096 And ReadCommand.Address <= 12287 Then
+
+            ' Low byte map addresses
+
+            HighByte += Convert.ToByte(128)
+
+            ' e.g. 0x1000 gives high byte 0x10, plus 128 is 0x90, and map 2 adds 64 for 0xD0.
+            If (ECUHardware.Version.GetMapNumber() = 2) Then HighByte += Convert.ToByte(64)
+
+            NewTrans.SetParameters(New Byte() {117, HighByte, LowByte, 0}, New Integer() {-1, -1, +ReadCommand.Address}, New Byte() {HighByte, LowByte, 0}, 2, 500, False, 0)
+            NewTrans.AddAltSync(New Byte() {255, 165, 2}, SerialTransaction.CheckSyncResult.SyncPinError)
+        Else
+
+            ' High byte map addresses
+
+            NewTrans.SetParameters(New Byte() {117, HighByte, LowByte, 0}, New Integer() {-1, -1, +ReadCommand.Address}, New Byte() {HighByte, LowByte, 0}, 2, 500, False, 0)
+            NewTrans.AddAltSync(New Byte() {255, 165, 2}, SerialTransaction.CheckSyncResult.SyncPinError)
+
+        End If
+
+        CommsTransList.AddTransaction(NewTrans)
+
+    End Sub
+    Public Overrides Sub GetAdHocLogData()
+        Dim NextAdHocAddress As Integer = 0
+        Dim LowCommandByte As Integer
+        Dim HighCommandByte As Integer
+        Dim LowByte As Byte
+        Dim HighByte As Byte
+
+        NextAdHocAddress = ECUHardware.DataLog.GetNextAdHocAddress
+        ' -1 means there is no ad hoc address to read, so a pause is queued in place of a read.
+        If NextAdHocAddress = -1 Then PauseSession() : Exit Sub
+
+        LowCommandByte = NextAdHocAddress Mod 256
+        HighCommandByte = (NextAdHocAddress - LowCommandByte) / 256
+        LowByte = CType(LowCommandByte, Byte)
+        ' Addresses must be below 65536, because the high part is not reduced Mod 256 before the
+        ' Byte conversion.
+        HighByte = CType(HighCommandByte, Byte)
+
+
+        Dim NewTrans As New SerialTransaction
+
+
+        ' Unlike DoSingleByteRead, ad hoc reads from 4096 up send the raw high byte with no map
+        ' offset.
+        If NextAdHocAddress < 4096 Then
+            NewTrans.SetParameters(New Byte() {120, HighByte, LowByte, 0}, New Integer() {-1, -1, +NextAdHocAddress}, New Byte() {HighByte, LowByte, 0}, 2, 500, False, 0)
+        Else
+            NewTrans.SetParameters(New Byte() {117, HighByte, LowByte, 0}, New Integer() {-1, -1, +NextAdHocAddress}, New Byte() {HighByte, LowByte, 0}, 2, 500, False, 0)
+            NewTrans.AddAltSync(New Byte() {255, 165, 2}, SerialTransaction.CheckSyncResult.SyncPinError)
+        End If
+
+        NewTrans.SetSyncRules(3)
+        NewTrans.SetDataLogFlag(True)
+        CommsTransList.AddTransaction(NewTrans)
+    End Sub
+    Public Overrides Sub AnnounceTableLogCapabilities()
+        ' Announces the presence of a high speed table data logging function
+
+
+        ' Define the high speed logging properties here.
+
+
+        ECUHardware.DataLog.LogTable.SetTableParameters(&H4080, 4, &H80, 0, 120, 2, &H20, 0, 8)
+
+    End Sub
+    Public Overrides Sub GetTableLogData()
+        ' Override this to read the table data in ECUs with the older families of protocols.
+
+        ' This older version of the table data protocol is far less elegant - it requires
+        ' a serial TX to be sent to the ECU for EVERY DATAPOINT...
+
+        If CommsTransList.GetCurrentState = 5 Then Exit Sub
+
+        ' The return above skips queueing while the current state is 5. This transaction passes 5
+        ' where the other transactions pass 2.
+        Dim NewTrans As New SerialTransaction
+        Dim StartPoint As Integer
+        Dim EndPoint As Integer
+        Dim TXAddress() As Integer
+        Dim TXByte() As Byte
+        Dim i As Integer
+
+        ' The names are crossed: EndPoint holds the table start point and StartPoint holds the
+        ' current length.
+        EndPoint = ECUHardware.DataLog.LogTable.GetCurrentStartPoint
+        StartPoint = ECUHardware.DataLog.LogTable.GetCurrentLength
+
+        ' Two header entries, then one slot tagged -501 - EndPoint, e.g. start point 5 gives -506,
+        ' then -500 slots, for StartPoint data slots in all.
+        TXAddress = New Integer() {-1, -1, -501 - EndPoint}
+        Array.Resize(TXAddress, StartPoint + 2)
+
+        ' EndPoint must be 0 to 255 and StartPoint 1 to 255, or the Byte conversions overflow. The
+        ' start point goes into both the command and the second header byte.
+        TXByte = New Byte() {0, CType(EndPoint, Byte), CType(StartPoint, Byte)}
+        Array.Resize(TXByte, StartPoint + 2)
+
+        ' Filling starts at index 3, so slot 2 keeps its -501 - EndPoint tag.
+        For i = 3 To StartPoint + 1
+            TXAddress(i) = -500
+            TXByte(i) = 1
+        Next
+
+        ' Position at database entry
+        NewTrans.SetParameters(New Byte() {117, 255, CType(EndPoint, Byte), CType(StartPoint - 1, Byte)}, TXAddress, TXByte, 5, 2000, False, 0)
+        CommsTransList.AddTransaction(NewTrans)
+
+    End Sub
+    Public Overrides Sub DoSingleByteWrite(ByRef ReadCommand As MemoryCommand)
+        Dim LowCommandByte As Integer
+        Dim HighCommandByte As Integer
+        Dim NewTrans As SerialTransaction
+        Dim LowByte As Byte
+        Dim HighByte As Byte
+
+        ' The limit is 4097 inclusive, so 4096 and 4097 are written here with 170 and never reach
+        ' the low byte map branch, even though reads treat 4096 as map.
+        If ReadCommand.Address >= 0 And ReadCommand.Address <= 4097 Then
+            ' Address is in RAM / IOBase area so different transmission mode is needed
+            If CommsTransList.GetNextState <> 2 Then
+                NewTrans = New SerialTransaction
+                ' Queued only when GetNextState is not 2. Here it sends 128, where
+                ' ELRALIXProtocol92Plus sends 127.
+                NewTrans.SetParameters(New Byte() {120, 128, 0, 0}, New Integer() {-1, -1, -2}, New Byte() {128, 0, 0}, 2, 500, False, 0)
+                CommsTransList.AddTransaction(NewTrans)
+            End If
+
+            LowCommandByte = ReadCommand.Address Mod 256
+            HighCommandByte = (ReadCommand.Address - LowCommandByte) / 256
+            LowByte = CType(LowCommandByte, Byte)
+            HighByte = CType(HighCommandByte, Byte)
+            NewTrans = New SerialTransaction
+            NewTrans.SetParameters(New Byte() {170, HighByte, LowByte, ReadCommand.DataValue}, New Integer() {-1, -1, +ReadCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
+            CommsTransList.AddTransaction(NewTrans)
+        Else
+            LowCommandByte = ReadCommand.Address Mod 256
+            HighCommandByte = (ReadCommand.Address - LowCommandByte) / 256
+            LowByte = CType(LowCommandByte, Byte)
+            HighByte = CType(HighCommandByte, Byte)
+
+            If ReadCommand.Address >= 4096 And ReadCommand.Address <= 12287 Then
+                ' Unlike the read paths, the map offset is applied only when
+                ' ECUHardware.CurrentMap is False.
+                If ECUHardware.CurrentMap = False Then
+                    ' Low byte map addresses
+
+                    HighByte += Convert.ToByte(128)
+
+                    If (ECUHardware.Version.GetMapNumber() = 2) Then HighByte += Convert.ToByte(64)
+                End If
+
+                NewTrans = New SerialTransaction
+                ' Writes here carry five bytes, with a 0 before the data value.
+                NewTrans.SetParameters(New Byte() {58, HighByte, LowByte, 0, ReadCommand.DataValue}, New Integer() {-1, -1, +ReadCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
+                NewTrans.AddAltSync(New Byte() {255, 165, 2}, SerialTransaction.CheckSyncResult.SyncPinError)
+                CommsTransList.AddTransaction(NewTrans)
+
+                ' it is high byte multiplier - standard address
+            ElseIf ReadCommand.Address >= &H4000 And ReadCommand.Address <= &HFFFF Then
+                ' Writes from 0x4000 to 0xFFFF send the raw address. Addresses from 0x3000 to
+                ' 0x3FFF, and those above 0xFFFF, match neither branch, so nothing is queued for
+                ' them.
+                NewTrans = New SerialTransaction
+                NewTrans.SetParameters(New Byte() {58, HighByte, LowByte, 0, ReadCommand.DataValue}, New Integer() {-1, -1, +ReadCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
+                NewTrans.AddAltSync(New Byte() {255, 165, 2}, SerialTransaction.CheckSyncResult.SyncPinError)
+                CommsTransList.AddTransaction(NewTrans)
+
+            End If
+
+        End If
+    End Sub
+    ''' <summary>
+    ''' 64 matches DoMultiByteRead, whose count byte is capped at 63 because the count is
+    ''' zero-indexed.
+    ''' </summary>
+    Public Overrides Function GetMaxReadBytes() As Integer
+        ' Returns the maximum number of byte which can be read from the ECU
+        ' in a single transaction.
+        Return 64
+    End Function
+    Public Overrides Sub DoMultiByteRead(ByRef ReadCommand As List(Of MemoryCommand))
+        ' Dooes a multibyte read from the ECU.
+        ' Sends a liner communications request based on the values within ReadCommand.
+        Dim NumBytes As Integer
+        Dim LowCommandByte As Integer
+        Dim HighCommandByte As Integer
+        Dim LowByte As Byte
+        Dim HighByte As Byte
+        Dim StartAddress As Integer
+        Dim EndAddress As Integer
+        Dim NewTrans As SerialTransaction
+        Dim Command As MemoryCommand
+        Dim ExtraCommByte As Byte
+        Dim Pointer As Integer
+        Dim AddressMap() As Integer
+        Dim ByteMap() As Byte
+
+        ' First throws InvalidOperationException on an empty list, so callers must pass at least
+        ' one command.
+        StartAddress = ReadCommand.First.Address
+
+
+        ' First do check to see that address is within calibration region (within 64 of the start+)
+        ' and check for calibration / OS overlap :
+        NumBytes = 0
+        EndAddress = StartAddress
+
+        For Each Command In ReadCommand
+            ' Only commands strictly after the first one and within 63 of it are counted.
+            ' Duplicates each count, and at least four are needed for a block read.
+            If Command.Address > StartAddress And Command.Address <= StartAddress + 63 And Command.Address >= 0 And Command.Address < &H10000 Then
+                ' Within region
+                NumBytes += 1
+                If Command.Address > EndAddress Then EndAddress = Command.Address
+            End If
+        Next
+
+
+        ' Worth doing a multi read ?
+        If NumBytes > 3 Then
+            ' Multibyte read justified
+
+            NumBytes = EndAddress - StartAddress
+            ' Don't forget that numbytes is zero indexed at the D/L side...
+            If NumBytes > 63 Then
+                NumBytes = 63
+                EndAddress = StartAddress + 63
+            End If
+
+            If NumBytes < 0 Then NumBytes = 0 : EndAddress = StartAddress
+
+            ' The count is zero-indexed: start 0x2000 and end 0x2010 give 16 and read 17 bytes.
+            ExtraCommByte = CType(NumBytes, Byte)
+
+            LowCommandByte = StartAddress Mod 256
+            HighCommandByte = (StartAddress - LowCommandByte) / 256
+            LowByte = CType(LowCommandByte, Byte)
+            HighByte = CType(HighCommandByte, Byte)
+
+
+            ' Clear the array of commands
+            AddressMap = New Integer() {}
+            ByteMap = New Byte() {}
+            ' Two header entries plus NumBytes + 1 data entries. Addresses between the requested
+            ' ones are read as well.
+            Array.Resize(AddressMap, NumBytes + 3)
+            Array.Resize(ByteMap, NumBytes + 3)
+
+            ' Fill the command area :
+            AddressMap(0) = -1 ' not stored
+            ByteMap(0) = HighByte
+            AddressMap(1) = -1 ' not stored
+            ByteMap(1) = LowByte
+
+            For Pointer = 0 To NumBytes
+                AddressMap(Pointer + 2) = StartAddress + Pointer
+                ByteMap(Pointer + 2) = 0
+            Next
+
+            NewTrans = New SerialTransaction
+
+            ' 16 to 47 is the high byte of 0x1000 to 0x2FFF, the same low byte map range
+            ' DoSingleByteRead uses. Other block reads use 120, whereas single reads from 0x3000
+            ' up use 117.
+            If HighByte >= 16 And HighByte <= 47 Then
+                ' Low byte multiplier map
+
+                HighByte += Convert.ToByte(128)
+
+                If (ECUHardware.Version.GetMapNumber() = 2) Then HighByte += Convert.ToByte(64)
+
+                ByteMap(0) = HighByte
+
+                ' The trailing figure grows with the block at 400 + 10 per byte, e.g. 1030 for
+                ' NumBytes 63.
+                NewTrans.SetParameters(New Byte() {117, HighByte, LowByte, ExtraCommByte}, AddressMap, ByteMap, 2, 400 + (10 * NumBytes), False, 0)
+                NewTrans.AddAltSync(New Byte() {255, 165, 2}, SerialTransaction.CheckSyncResult.SyncPinError)
+
+            Else ' standard or high byte multiplier map command
+
+                NewTrans.SetParameters(New Byte() {120, HighByte, LowByte, ExtraCommByte}, AddressMap, ByteMap, 2, 400 + (10 * NumBytes), False, 0)
+
+            End If
+
+            CommsTransList.AddTransaction(NewTrans)
+
+            ' Then add the remainder of the non fitting commands :
+            For Each ToMuchByteRead In ReadCommand
+                ' Commands outside StartAddress to EndAddress, including any below the first
+                ' command, are read singly. Those inside are covered by the block.
+                If ToMuchByteRead.Address < StartAddress Or ToMuchByteRead.Address > EndAddress Then
+                    ' Do a single byte read
+                    DoSingleByteRead(ToMuchByteRead)
+                End If
+            Next
+        Else
+            ' Its not worth doing a multibyte read - so send individual commands for each byte.
+            For Each SingleByteRead In ReadCommand
+                DoSingleByteRead(SingleByteRead)
+            Next
+        End If
+    End Sub
+    Public Overrides Sub DoMultiByteWrite(ByRef ReadCommand As System.Collections.Generic.List(Of MemoryCommand))
+        For Each SingleByteWrite In ReadCommand
+            DoSingleByteWrite(SingleByteWrite)
+        Next
+    End Sub
+    ''' <summary>
+    ''' Returns when the current state is 1, the value this pause transaction passes, so repeated
+    ''' calls while one is current add nothing.
+    ''' </summary>
+    Public Overrides Sub PauseSession()
+        Dim NewTrans As SerialTransaction
+        Dim TXByte() As Byte
+        ' Quick way of downloading a tune - do a session reset and create a comms pause...
+        If CommsTransList.GetCurrentState = 1 Then Exit Sub
+
+        NewTrans = New SerialTransaction
+        TXByte = New Byte() {18}
+        ' Sends one byte, 18, with no reply bytes mapped.
+        NewTrans.SetParameters(TXByte, New Integer() {}, New Byte() {}, 1, 1000, False, 400)
+        NewTrans.SetSyncRules(3)
+
+        CommsTransList.AddTransaction(NewTrans)
+
+    End Sub
+    Public Overrides Function ResendPinNumber() As Boolean
+        ' As this protocol does not obey the ECU's sync pin, there is no need to raise
+        Return False
+    End Function
+
+
+End Class

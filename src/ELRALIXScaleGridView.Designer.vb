@@ -1,0 +1,15 @@
+Partial Class ELRALIXScaleGridView
+    Inherits System.Windows.Forms.DataGridView
+
+    Private Sub InitializeComponent()
+        CType(Me, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'ELRALIXDataGridView
+        '
+        CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
