@@ -89,6 +89,7 @@ Public Class ECUVersion
 
     End Enum
     Public Enum ParamDef
+        Unknown = 0
         Subaru92_6 = 1
         Impreza97_8 = 2
         Legacy97_8 = 3

@@ -111,3 +111,8 @@ Partial Public Class ELRALIXTabControl
         NameChangeTextBox.Clear()
     End Sub
 End Class
+
+Partial Public Class ELRALIXTabControl
+    Private Sub me_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+    End Sub
+End Class

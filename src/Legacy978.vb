@@ -10,7 +10,7 @@ Public Class Legacy978
     ''' must cast it. Besides building the layout, it passes the Data Logger tree to the log store,
     ''' so each call also replaces what the logger was given.
     ''' </summary>
-    Public Function d() As Object
+    Public Function Create_Legacy97_8_Definition() As Object
 #Region "  Conversion Initialisation  "
     ' Filled only at the end, after every tree is built. The Add order there sets the order of the
     ' top-level nodes.
@@ -95,23 +95,23 @@ Public Class Legacy978
     Dim maxboost As New Parameter("148E", "Maximum Required Boost", Parameter.ECUDataType.ECUSingle, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
     ' 256/262144 = 1/1024, about 0.000977 per count. Thres1 and Thres2 are ECUSigned and sit two
     ' addresses apart, at 4006 and 4008.
-    Dim MapSwitchThres1 As New Parameter("4006", "Map Switch Thres 1", Parameter.ECUDataType.ECUSigned, New Single() {256.0 / 262144.0, 0, 0}, 1, 1, "F2", Nothing)
-    Dim MapSwitchThres2 As New Parameter("4008", "Map Switch Thres 2", Parameter.ECUDataType.ECUSigned, New Single() {256.0 / 262144.0, 0, 0}, 1, 1, "F2", Nothing)
+    Dim MapSwitchThres1 As New Parameter("4006", "Map Switch Thres 1", Parameter.ECUDataType.ECUDouble, New Single() {256.0 / 262144.0, 0, 0}, 1, 1, "F2", Nothing)
+    Dim MapSwitchThres2 As New Parameter("4008", "Map Switch Thres 2", Parameter.ECUDataType.ECUDouble, New Single() {256.0 / 262144.0, 0, 0}, 1, 1, "F2", Nothing)
     Dim MapSwitchThresTP As New Parameter("400a", "Map Switch Thres Ign", Parameter.ECUDataType.ECUSingle, New Single() {1.0 / 255.0, 0, 0}, 1, 1, "F2", Nothing)
     Dim MapSwitchCELFlashLength As New Parameter("400b", "CEL Flash Length on Map Switch", Parameter.ECUDataType.ECUSingle, New Single() {1.0 / 510.0, 0, 0}, 1, 1, "F1", Nothing)
     ' 1/32768 is about 0.0000305 per count. PerMapFuelScale uses the same step, and fuel_trim_map
     ' uses 100 times it.
-    Dim InjScale As New Parameter("400c", "Injector Scale", Parameter.ECUDataType.ECUSigned, New Single() {1.0 / 32768.0, 0, 0}, 1, 1, "F2", Nothing)
+    Dim InjScale As New Parameter("400c", "Injector Scale", Parameter.ECUDataType.ECUDouble, New Single() {1.0 / 32768.0, 0, 0}, 1, 1, "F2", Nothing)
     Dim Mafless As New Parameter("400e", "MAFless Enable", Parameter.ECUDataType.ECUSingle, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
 
-    Dim IntTempGrad As New Parameter("4018", "IAT Sensor Gradient", Parameter.ECUDataType.ECUSigned, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
-    Dim IntTempOff As New Parameter("401a", "IAT Sensor Offset", Parameter.ECUDataType.ECUSigned, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
-    Dim MapBoostGrad As New Parameter("401c", "MAP Sensor Boost Gradient", Parameter.ECUDataType.ECUSigned, New Single() {1.0, 0, 0}, 1, 1, "F1", Nothing)
-    Dim MapBoostOff As New Parameter("401e", "MAP Sensor Boost Offset", Parameter.ECUDataType.ECUSigned, New Single() {1.0, 0, 0}, 1, 1, "F1", Nothing)
-    Dim MapBaroGrad As New Parameter("4020", "MAP Sensor Baro Gradient", Parameter.ECUDataType.ECUSigned, New Single() {1.0, 0, 0}, 1, 1, "F1", Nothing)
-    Dim MapBaroOff As New Parameter("4022", "MAP Sensor Baro Offset", Parameter.ECUDataType.ECUSigned, New Single() {1.0, 0, 0}, 1, 1, "F1", Nothing)
-    Dim MapBaroSsmGrad As New Parameter("4024", "MAP Sensor Baro SSM Gradient", Parameter.ECUDataType.ECUSigned, New Single() {1.0, 0, 0}, 1, 1, "F1", Nothing)
-    Dim MapBaroSsmOff As New Parameter("4026", "MAP Sensor Baro SSM Offset", Parameter.ECUDataType.ECUSigned, New Single() {1.0, 0, 0}, 1, 1, "F1", Nothing)
+    Dim IntTempGrad As New Parameter("4018", "IAT Sensor Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
+    Dim IntTempOff As New Parameter("401a", "IAT Sensor Offset", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
+    Dim MapBoostGrad As New Parameter("401c", "MAP Sensor Boost Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 1, 1, "F1", Nothing)
+    Dim MapBoostOff As New Parameter("401e", "MAP Sensor Boost Offset", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 1, 1, "F1", Nothing)
+    Dim MapBaroGrad As New Parameter("4020", "MAP Sensor Baro Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 1, 1, "F1", Nothing)
+    Dim MapBaroOff As New Parameter("4022", "MAP Sensor Baro Offset", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 1, 1, "F1", Nothing)
+    Dim MapBaroSsmGrad As New Parameter("4024", "MAP Sensor Baro SSM Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 1, 1, "F1", Nothing)
+    Dim MapBaroSsmOff As New Parameter("4026", "MAP Sensor Baro SSM Offset", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 1, 1, "F1", Nothing)
     Dim EnableTurboTrans As New Parameter("402F", "Enable Turbo Trans Scaling", Parameter.ECUDataType.ECUSingle, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
     ' This uses the same address and settings as ignTrim, but it is a separate object. This one
     ' sits in the IAM calibration group, while ignTrim feeds the "IAM" log channel.
@@ -121,23 +121,23 @@ Public Class Legacy978
     Dim KnockAfterReset As New Parameter("1D97", "IAM After Reset", Parameter.ECUDataType.ECUSingle, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
     Dim KnockIAM As New Parameter("1D7E", "IAM Ign Adv Thresh", Parameter.ECUDataType.ECUSingle, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
 
-    Dim MAF_scale As New Parameter("100a", "MAF Scale", Parameter.ECUDataType.ECUSigned, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
+    Dim MAF_scale As New Parameter("100a", "MAF Scale", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
 
-    Dim PerMapFuelScale As New Parameter("102a", "Per Map Fuel Scale", Parameter.ECUDataType.ECUSigned, New Single() {1.0 / 32768.0, 0, 0}, 1, 1, "F3", Nothing)
+    Dim PerMapFuelScale As New Parameter("102a", "Per Map Fuel Scale", Parameter.ECUDataType.ECUDouble, New Single() {1.0 / 32768.0, 0, 0}, 1, 1, "F3", Nothing)
     Dim iFuelOff As New Parameter("1039", "CL Fuelling Disable", Parameter.ECUDataType.ECUSingle, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
 
-    Dim RpmLimit1 As New Parameter("1418", "RPM Limit 1", Parameter.ECUDataType.ECUSigned, New Single() {0, 0, 120000000.0}, 1, 1, "F0", Nothing)
-    Dim RpmLimit2 As New Parameter("141C", "RPM Limit 2", Parameter.ECUDataType.ECUSigned, New Single() {0, 0, 120000000.0}, 1, 1, "F0", Nothing)
-    Dim RpmLimit3 As New Parameter("185C", "RPM Limit 3", Parameter.ECUDataType.ECUSigned, New Single() {0, 0, 120000000.0}, 1, 1, "F0", Nothing)
-    Dim RpmLimit4 As New Parameter("185E", "RPM Limit 4", Parameter.ECUDataType.ECUSigned, New Single() {0, 0, 120000000.0}, 1, 1, "F0", Nothing)
-    Dim RpmRestart As New Parameter("2BAA", "RPM Restart", Parameter.ECUDataType.ECUSigned, New Single() {0, 0, 120000000.0}, 1, 1, "F0", Nothing)
+    Dim RpmLimit1 As New Parameter("1418", "RPM Limit 1", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000.0}, 1, 1, "F0", Nothing)
+    Dim RpmLimit2 As New Parameter("141C", "RPM Limit 2", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000.0}, 1, 1, "F0", Nothing)
+    Dim RpmLimit3 As New Parameter("185C", "RPM Limit 3", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000.0}, 1, 1, "F0", Nothing)
+    Dim RpmLimit4 As New Parameter("185E", "RPM Limit 4", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000.0}, 1, 1, "F0", Nothing)
+    Dim RpmRestart As New Parameter("2BAA", "RPM Restart", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000.0}, 1, 1, "F0", Nothing)
     Dim SpeedLimit1 As New Parameter("16c7", "Speed Limit 1 in MPH", Parameter.ECUDataType.ECUSingle, New Single() {1.243, 0, 0}, 1, 1, "F0", Nothing)
     Dim SpeedLimit2 As New Parameter("16c8", "Speed Limit 2 in MPH", Parameter.ECUDataType.ECUSingle, New Single() {1.243, 0, 0}, 1, 1, "F0", Nothing)
     Dim SpeedLimit3 As New Parameter("16c9", "Speed Limit 3 in MPH", Parameter.ECUDataType.ECUSingle, New Single() {1.243, 0, 0}, 1, 1, "F0", Nothing)
 
     ' There are 64 ECUSigned entries at 1080. At two addresses per signed cell, the curve fills
     ' 1080..10FF and ends where fuel_map_rpm begins at 1100.
-    Dim MafCurve As New Parameter("1080", "MAF Curve (MAF Voltage)", Parameter.ECUDataType.ECUSigned, New Single() {1.0, 0, 0}, 1, 64, "F0", MafV)
+    Dim MafCurve As New Parameter("1080", "MAF Curve (MAF Voltage)", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 1, 64, "F0", MafV)
 
     ' Coolant-indexed via coolantLUT, not coolantTemp. The table axis follows the LUT channel,
     ' which has its own conversion.
@@ -223,7 +223,7 @@ Public Class Legacy978
 
     ' There are 64 two-address signed cells at 0de0, so the table fills 0de0..0e5f. LearnedFineIgn
     ' starts at 0e60, directly after it. The scale is 100/32768, about 0.00305 per count.
-    Dim fuel_trim_map As New Parameter("0de0", "Fuelling Trim (AFR)", Parameter.ECUDataType.ECUSigned, New Single() {100.0 / 32768.0, 0, 0}, 8, 8, "F1", Nothing)
+    Dim fuel_trim_map As New Parameter("0de0", "Fuelling Trim (AFR)", Parameter.ECUDataType.ECUDouble, New Single() {100.0 / 32768.0, 0, 0}, 8, 8, "F1", Nothing)
     Dim fuel_trim_map_rpm As New Parameter("1680", "Engine Speed (RPM)(Trim)", Parameter.ECUDataType.ECUSingle, New Single() {50.0, 0, 0}, 8, 1, "F0", EngRpm)
     Dim fuel_trim_map_load As New Parameter("1688", "Engine Load ()(Trim)", Parameter.ECUDataType.ECUSingle, New Single() {1.0, 0, 0}, 1, 8, "F0", EngLoad)
 
@@ -271,7 +271,7 @@ Public Class Legacy978
 
     ' This table starts at 0e60, directly after fuel_trim_map. The ECUSignedDegrees type is used
     ' only here.
-    Dim LearnedFineIgn As New Parameter("0e60", "Learned Fine Ignition displayed in degrees", Parameter.ECUDataType.ECUSignedDegrees, New Single() {0.25, 0, 0}, 8, 8, "F2", Nothing)
+    Dim LearnedFineIgn As New Parameter("0e60", "Learned Fine Ignition displayed in degrees", Parameter.ECUDataType.ECUSignedSingle, New Single() {0.25, 0, 0}, 8, 8, "F2", Nothing)
     Dim KSEngineSpeedAxis As New Parameter("1700", "Knock Engine Speed Axis for Advance in RPM", Parameter.ECUDataType.ECUSingle, New Single() {50.0, 0, 0}, 8, 1, "F0", EngRpm)
     Dim KSEngineLoadAxis As New Parameter("1708", "Knock Engine Load Axis", Parameter.ECUDataType.ECUSingle, New Single() {1.0, 0, 0}, 1, 8, "F0", EngLoad)
 
@@ -737,7 +737,7 @@ Public Class Legacy978
     Dim ssmCreator As New CreateSSMUserObject9798()
     ' The SSM entries come from CreateSSMUserObject9798 and are built with False. They sit under
     ' CEL, after the flash length entry.
-    BaseCEL.Add(ssmCreator.c(False))
+    BaseCEL.Add(ssmCreator.CreateSSMUserObject(False))
 
     ' This has five children. CurrentMapCol is the one built with True.
     Dim MapSwitching As New TreeObject("Map Switching")
@@ -753,7 +753,7 @@ Public Class Legacy978
 
     ' There are 128 ECUSigned entries at 4080. It is the only LogParam here that holds a table
     ' rather than a single channel.
-    Dim logUserObject As New Parameter("4080", "SSM Log Table", Parameter.ECUDataType.ECUSigned, New Single() {1.0, 0, 0}, 128, 1, "F0", Nothing)
+    Dim logUserObject As New Parameter("4080", "SSM Log Table", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 128, 1, "F0", Nothing)
     Dim tableLoggerObject As New UserObject("Table Logger", UserObject.UserObjectType.LogParam, False)
     tableLoggerObject.Add(logUserObject)
 

@@ -209,6 +209,14 @@ Public Class MemoryMap
         Public Function IsBlockVolatile() As Boolean
             Return Me.Volatile
         End Function
+        'RemoveAllNotifications: Take the callback out of every notification list; the indices stay as they are.
+        Public Sub RemoveAllNotifications(ByVal Callback As MemoryDataSink.CallbackMemoryUpdate)
+            Me.BlockLock.EnterWriteLock()
+            For Each NotifyList In Me.NotifyLinkList
+                NotifyList.RemoveAll(Function(Item) Item.Equals(Callback))
+            Next
+            Me.BlockLock.ExitWriteLock()
+        End Sub
     End Class
     Public Class CommsCommand
         Public Address As Integer

@@ -6,7 +6,7 @@ Public Class Subaru926
     ''' ECU family. Returns them as a Collection of tree groups in display order. The firmware
     ''' version is read once per call, and each call creates fresh objects.
     ''' </summary>
-    Function f()
+    Function Create_Subaru926_Definition()
 
         Dim Char33488 As String
         Dim Char33796 As String
@@ -285,8 +285,8 @@ Public Class Subaru926
         param1187 = New Parameter("211a", "Map Switch Enable", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
         ' A word scaled by 1/1023: raw 1023 shows 1.0 and raw 512 shows about 0.5. The Ign Off
         ' threshold at 2120 is a byte scaled by 1/255 instead.
-        param1189 = New Parameter("211c", "Ign On Throttle Position 1", Parameter.ECUDataType.ECUWord, New Single() {1 / 1023, 0, 0}, 1, 1, "F1")
-        param1190 = New Parameter("211e", "Ign On Throttle Position 2", Parameter.ECUDataType.ECUWord, New Single() {1 / 1023, 0, 0}, 1, 1, "F1")
+        param1189 = New Parameter("211c", "Ign On Throttle Position 1", Parameter.ECUDataType.ECUDouble, New Single() {1 / 1023, 0, 0}, 1, 1, "F1")
+        param1190 = New Parameter("211e", "Ign On Throttle Position 2", Parameter.ECUDataType.ECUDouble, New Single() {1 / 1023, 0, 0}, 1, 1, "F1")
         param1192 = New Parameter("2120", "Ign Off Throttle Position", Parameter.ECUDataType.ECUSingle, New Single() {1 / 255, 0, 0}, 1, 1, "F2")
         param1191 = New Parameter("211b", "CEL Flash Length on Map Switch", Parameter.ECUDataType.ECUSingle, New Single() {1 / 255, 0, 0}, 1, 1, "F1")
 
@@ -320,8 +320,8 @@ Public Class Subaru926
             speedLimit = False
         End If
 
-        injectorScaling = New Parameter("2122", "Injector Scale (%)", Parameter.ECUDataType.ECUWord, New Single() {100 / 3276800, 0, 0}, 1, 1, "F2")
-        param55000 = New Parameter("800a", "MAF Scale", Parameter.ECUDataType.ECUWord, New Single() {1, 0, 0}, 1, 1, "F0")
+        injectorScaling = New Parameter("2122", "Injector Scale (%)", Parameter.ECUDataType.ECUDouble, New Single() {100 / 3276800, 0, 0}, 1, 1, "F2")
+        param55000 = New Parameter("800a", "MAF Scale", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0")
         param35081 = New Parameter("8909", "Mimimum Boost Solenoid Duty (%)", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 1, 1, "F0")
         ' This uses the same address and scaling as param1140 but is a separate instance. This one
         ' is the editable IAM value in Knock Control; param1140 is the logged IAM channel in the
@@ -330,7 +330,7 @@ Public Class Subaru926
         ' Each count is 0.0425 bar above -1: raw 0 reads -1.000 and raw 100 reads 3.250.
         param32772 = New MaxBoostParameter("2105", Parameter.ECUDataType.ECUSingle, New LinearConversion(0.0425, -1, 0, "F3"))
         ' Raw 32768 reads 1.000.
-        PerMapFuelScaleParam = New Parameter("8078", "Per Map Fuel Scale", Parameter.ECUDataType.ECUWord, New Single() {1 / 32768, 0, 0}, 1, 1, "F3")
+        PerMapFuelScaleParam = New Parameter("8078", "Per Map Fuel Scale", Parameter.ECUDataType.ECUDouble, New Single() {1 / 32768, 0, 0}, 1, 1, "F3")
 
         '--------MAFless Mode-------------------------------------------------------
 
@@ -342,8 +342,8 @@ Public Class Subaru926
         param33874.AddByteSelection("MAFless (MAP Based Load)", 1)
 
         '--------IAT Sensor-----------------------------------------------
-        param8496 = New Parameter("2130", "IAT Sensor Gradient", Parameter.ECUDataType.ECUWord, New Single() {1, 0, 0}, 1, 1, "F0")
-        param8498 = New Parameter("2132", "IAT Sensor Offset", Parameter.ECUDataType.ECUWord, New Single() {1, 0, 0}, 1, 1, "F0")
+        param8496 = New Parameter("2130", "IAT Sensor Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0")
+        param8498 = New Parameter("2132", "IAT Sensor Offset", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0")
 
         '--------IAT ----------------------------------------------------
 
@@ -352,11 +352,11 @@ Public Class Subaru926
 
         '--------RPM Limiting----------------------------------------
 
-        param35065 = New Parameter(Char33796, "RPM Limit 1 (RPM)", Parameter.ECUDataType.ECUWord, New Single() {0, 0, 120000000}, 1, 1, "F0")
-        param35067 = New Parameter(Char33800, "RPM Limit 2 (RPM)", Parameter.ECUDataType.ECUWord, New Single() {0, 0, 120000000}, 1, 1, "F0")
-        param35126 = New Parameter(Char33804, "RPM Limit 3 (RPM)", Parameter.ECUDataType.ECUWord, New Single() {0, 0, 120000000}, 1, 1, "F0")
-        param35476 = New Parameter(Char33808, "RPM Limit 4 (RPM)", Parameter.ECUDataType.ECUWord, New Single() {0, 0, 120000000}, 1, 1, "F0")
-        param35574 = New Parameter(Char33812, "RPM Restart (RPM)", Parameter.ECUDataType.ECUWord, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        param35065 = New Parameter(Char33796, "RPM Limit 1 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        param35067 = New Parameter(Char33800, "RPM Limit 2 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        param35126 = New Parameter(Char33804, "RPM Limit 3 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        param35476 = New Parameter(Char33808, "RPM Limit 4 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        param35574 = New Parameter(Char33812, "RPM Restart (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
 
         '--------Speed Limiting-------------------------------------
 
@@ -373,12 +373,12 @@ Public Class Subaru926
 
         '--------MAP Sensor------------------------------------------------------------------------
 
-        MAPSensorBoostGradient = New Parameter("2124", "MAP Sensor Boost Gradient", Parameter.ECUDataType.ECUWord, New Single() {1, 0, 0}, 1, 1, "F1")
-        MAPSensorBoostGradientOffset = New Parameter("2126", "MAP Sensor Boost Offset", Parameter.ECUDataType.ECUWord, New Single() {1, 0, 0}, 1, 1, "F1")
-        MAPSensorBaroGradient = New Parameter("2128", "MAP Sensor Baro Gradient", Parameter.ECUDataType.ECUWord, New Single() {1, 0, 0}, 1, 1, "F1")
-        MAPSensorBaroGradientOffset = New Parameter("212a", "MAP Sensor Baro Offset", Parameter.ECUDataType.ECUWord, New Single() {1, 0, 0}, 1, 1, "F1")
-        MAPSensorBaroSSMGradient = New Parameter("212c", "MAP Sensor Baro SSM Gradient", Parameter.ECUDataType.ECUWord, New Single() {1, 0, 0}, 1, 1, "F1")
-        MAPSensorBaroSSMGradientOffset = New Parameter("212e", "MAP Sensor Baro SSM Offset", Parameter.ECUDataType.ECUWord, New Single() {1, 0, 0}, 1, 1, "F1")
+        MAPSensorBoostGradient = New Parameter("2124", "MAP Sensor Boost Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F1")
+        MAPSensorBoostGradientOffset = New Parameter("2126", "MAP Sensor Boost Offset", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F1")
+        MAPSensorBaroGradient = New Parameter("2128", "MAP Sensor Baro Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F1")
+        MAPSensorBaroGradientOffset = New Parameter("212a", "MAP Sensor Baro Offset", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F1")
+        MAPSensorBaroSSMGradient = New Parameter("212c", "MAP Sensor Baro SSM Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F1")
+        MAPSensorBaroSSMGradientOffset = New Parameter("212e", "MAP Sensor Baro SSM Offset", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F1")
 
         '--------Boost Dynamics-----------------------------------------------------------------
 
@@ -389,7 +389,7 @@ Public Class Subaru926
 
         '--------MAF Calibration------------------------------------------------
 
-        param55296 = New Parameter("8080", "MAF Curve (MAF Voltage)", Parameter.ECUDataType.ECUWord, New Single() {1, 0, 0}, 1, 64, "F0", param1037)
+        param55296 = New Parameter("8080", "MAF Curve (MAF Voltage)", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 64, "F0", param1037)
 
         '---Idle---
         IdleSpeedTarget = New Parameter("8A70", "Engine Speed Target at Idle (Coolant Temp)", Parameter.ECUDataType.ECUSingle, New Single() {12.5, 0, 0}, 16, 1, "F0", Param1090)
@@ -407,7 +407,7 @@ Public Class Subaru926
         param33040 = New Parameter("8110", "Engine Load ()(Fuel)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 16, "F0", param1178)
 
         '---Fuel Trims---
-        fuellingTrim = New Parameter("13b0", "Fuelling Trim (AFR)", Parameter.ECUDataType.ECUWord, New Single() {100 / 32768, 0, 0}, 8, 8, "F2")
+        fuellingTrim = New Parameter("13b0", "Fuelling Trim (AFR)", Parameter.ECUDataType.ECUDouble, New Single() {100 / 32768, 0, 0}, 8, 8, "F2")
         param1109 = New Parameter("8680", "Engine Speed (RPM)(Trim)", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 8, 1, "F0", Param1091)
         param1110 = New Parameter("8688", "Engine Load ()(Trim)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 8, "F0", param1178)
 
@@ -434,7 +434,7 @@ Public Class Subaru926
 
         '--------Knock Control--------------------------------------------------------------------------------
 
-        param5176 = New Parameter("1430", "Knock (Degrees)", Parameter.ECUDataType.ECUSignedWord, New Single() {0.25, 0, 0}, 8, 8, "F2")
+        param5176 = New Parameter("1430", "Knock (Degrees)", Parameter.ECUDataType.ECUSignedSingle, New Single() {0.25, 0, 0}, 8, 8, "F2")
         param5184 = New Parameter("8700", "Engine Speed (RPM)(Knock))", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 8, 1, "F0", Param1091)
         param5190 = New Parameter("8708", "Engine Load ()(Knock)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 8, "F0", param1178)
 
@@ -657,7 +657,7 @@ Public Class Subaru926
         CEL.Add(CELFlashLength)
         New4GCommon = New CreateSSMUserObject9296()
         ' The object returned here is appended to CEL after the map-switch flash length.
-        CEL.Add(New4GCommon.CreateUserObject())
+        CEL.Add(New4GCommon.CreateSSMUserObject())
 
         MapSwitching = New TreeObject("Map Switching")
         MapSwitching.Add(CurrentMap)
@@ -668,7 +668,7 @@ Public Class Subaru926
 
         '--- Logger Parameters ---
 
-        param33030 = New Parameter("2200", "SSM Log Table", Parameter.ECUDataType.ECUWord, New Single() {1, 0, 0}, &H1F, 1, "F0")
+        param33030 = New Parameter("2200", "SSM Log Table", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, &H1F, 1, "F0")
         Dim LogParameters As New UserObject("Table Logger", UserObject.UserObjectType.LogParam, False)
 
         LogParameters.Add(param33030)

@@ -12,7 +12,7 @@ Public Class Subaru978
     ''' call registers that map again. Motorsport Parameters and UserObjects are always constructed.
     ''' Only their placement in the trees depends on ECUHardware.MotorSport.
     ''' </summary>
-    Function g() As Object
+    Function Create_Subaru978_Definition() As Object
 
         Dim coll As New Collection
         ' This single UnityConversion instance is passed to every Parameter below that takes
@@ -91,14 +91,14 @@ Public Class Subaru978
         ' ECUInteger addresses in this file step by 2 (4006 and 4008, 401c to 4026, 2BA4 to 2BAA,
         ' 1502 and 1504), while ECUSingle addresses step by 1. A new entry at 4007, for example,
         ' would fall inside IgnOnTP1's second byte.
-        Dim IgnOnTP1 As New Parameter("4006", "Ign On Throttle Position 1", Parameter.ECUDataType.ECUInteger, New Single() {0.0009775171F, 0, 0}, 1, 1, "F1", Nothing)
-        Dim IgnOnTP2 As New Parameter("4008", "Ign On Throttle Position 2", Parameter.ECUDataType.ECUInteger, New Single() {0.0009775171F, 0, 0}, 1, 1, "F1", Nothing)
+        Dim IgnOnTP1 As New Parameter("4006", "Ign On Throttle Position 1", Parameter.ECUDataType.ECUDouble, New Single() {0.0009775171F, 0, 0}, 1, 1, "F1", Nothing)
+        Dim IgnOnTP2 As New Parameter("4008", "Ign On Throttle Position 2", Parameter.ECUDataType.ECUDouble, New Single() {0.0009775171F, 0, 0}, 1, 1, "F1", Nothing)
         ' 0.003921569 is 1/255 here, while the two ECUInteger throttle positions above use 1/1023.
         ' Raw 255 and raw 1023 respectively both read 1.0.
         Dim IgnOffTP As New Parameter("400a", "Ign Off Throttle Position", Parameter.ECUDataType.ECUSingle, New Single() {0.003921569F, 0, 0}, 1, 1, "F2", Nothing)
         ' 0.0019607844 is 0.5/255, so raw 255 reads 0.5.
         Dim CELFlashLength As New Parameter("400b", "CEL Flash Length on Map Switch", Parameter.ECUDataType.ECUSingle, New Single() {0.0019607844F, 0, 0}, 1, 1, "F1", Nothing)
-        Dim InjectorScaleParam As New Parameter("400c", "Injector Scale", Parameter.ECUDataType.ECUInteger, New Single() {3.0517578E-05F, 0, 0}, 1, 1, "F2", Nothing)
+        Dim InjectorScaleParam As New Parameter("400c", "Injector Scale", Parameter.ECUDataType.ECUDouble, New Single() {3.0517578E-05F, 0, 0}, 1, 1, "F2", Nothing)
 
         ' Unlike the other entries, this address is given as the integer &H400E rather than a hex
         ' string. It is the byte right after InjectorScaleParam's two bytes at 0x400C. The
@@ -107,14 +107,14 @@ Public Class Subaru978
         MaflessSelect.AddByteSelection("MAF Based Load", 0)
         MaflessSelect.AddByteSelection("MAFless (MAP Based Load)", 1)
 
-        Dim IATGradient As New Parameter("4018", "IAT Sensor Gradient", Parameter.ECUDataType.ECUInteger, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)
-        Dim IATOffset As New Parameter("401a", "IAT Sensor Offset", Parameter.ECUDataType.ECUInteger, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)
-        Dim MAPBoostGradient As New Parameter("401c", "MAP Sensor Boost Gradient", Parameter.ECUDataType.ECUInteger, New Single() {1, 0, 0}, 1, 1, "F1", Nothing)
-        Dim MAPBoostOffset As New Parameter("401e", "MAP Sensor Boost Offset", Parameter.ECUDataType.ECUInteger, New Single() {1, 0, 0}, 1, 1, "F1", Nothing)
-        Dim MAPBaroGradient As New Parameter("4020", "MAP Sensor Baro Gradient", Parameter.ECUDataType.ECUInteger, New Single() {1, 0, 0}, 1, 1, "F1", Nothing)
-        Dim MAPBaroOffset As New Parameter("4022", "MAP Sensor Baro Offset", Parameter.ECUDataType.ECUInteger, New Single() {1, 0, 0}, 1, 1, "F1", Nothing)
-        Dim MAPBaroSSMGradient As New Parameter("4024", "MAP Sensor Baro SSM Gradient", Parameter.ECUDataType.ECUInteger, New Single() {1, 0, 0}, 1, 1, "F1", Nothing)
-        Dim MAPBaroSSMOffset As New Parameter("4026", "MAP Sensor Baro SSM Offset", Parameter.ECUDataType.ECUInteger, New Single() {1, 0, 0}, 1, 1, "F1", Nothing)
+        Dim IATGradient As New Parameter("4018", "IAT Sensor Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)
+        Dim IATOffset As New Parameter("401a", "IAT Sensor Offset", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)
+        Dim MAPBoostGradient As New Parameter("401c", "MAP Sensor Boost Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F1", Nothing)
+        Dim MAPBoostOffset As New Parameter("401e", "MAP Sensor Boost Offset", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F1", Nothing)
+        Dim MAPBaroGradient As New Parameter("4020", "MAP Sensor Baro Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F1", Nothing)
+        Dim MAPBaroOffset As New Parameter("4022", "MAP Sensor Baro Offset", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F1", Nothing)
+        Dim MAPBaroSSMGradient As New Parameter("4024", "MAP Sensor Baro SSM Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F1", Nothing)
+        Dim MAPBaroSSMOffset As New Parameter("4026", "MAP Sensor Baro SSM Offset", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F1", Nothing)
         Dim CLFuellingDisable As New Parameter("1039", "CL Fuelling Disable", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
         Dim IAMAfterReset As New Parameter("1D97", "IAM After Reset", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
         Dim IAMIgnAdvThresh As New Parameter("1D7E", "IAM Ign Adv Thresh", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
@@ -122,8 +122,8 @@ Public Class Subaru978
         ' Parameter is the one placed in the IAM menu entry, while IgnAdvMultiplier feeds the IAM
         ' log entry.
         Dim IAMMultiplier As New Parameter("0d83", "Ignition Advance Multiplier", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
-        Dim MAFScale As New Parameter("100a", "MAF Scale", Parameter.ECUDataType.ECUInteger, converter, 1, 1, Nothing)
-        Dim PerMapFuelScaleParam As New Parameter("102a", "Per Map Fuel Scale", Parameter.ECUDataType.ECUInteger, New Single() {3.0517578E-05F, 0, 0}, 1, 1, "F3", Nothing)
+        Dim MAFScale As New Parameter("100a", "MAF Scale", Parameter.ECUDataType.ECUDouble, converter, 1, 1, Nothing)
+        Dim PerMapFuelScaleParam As New Parameter("102a", "Per Map Fuel Scale", Parameter.ECUDataType.ECUDouble, New Single() {3.0517578E-05F, 0, 0}, 1, 1, "F3", Nothing)
         Dim PerCylIgnFlag As New Parameter("1048", "Per Cyl Ign Flag", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
         Dim ThrottleThreshU As New Parameter("2b93", "Throttle Thresh U", Parameter.ECUDataType.ECUSingle, New LinearConversion(0.39215687, 0, 0, "F1"), 1, 1, Nothing)
         Dim ThrottleThreshD As New Parameter("2b94", "Throttle Thresh D", Parameter.ECUDataType.ECUSingle, New LinearConversion(0.39215687, 0, 0, "F1"), 1, 1, Nothing)
@@ -140,11 +140,11 @@ Public Class Subaru978
         ' RPMLimit1 sits at 2BAE while limits 2 to 5 run from 2BA4 to 2BAA, so the numbering does
         ' not follow address order. Like RequestedAFR and Fuelling, these set only the third
         ' element of the scale array.
-        Dim RPMLimit1 As New Parameter("2BAE", "RPM Limit 1", Parameter.ECUDataType.ECUInteger, New Single() {0, 0, 1.2E+08F}, 1, 1, "F0", Nothing)
-        Dim RPMLimit2 As New Parameter("2BA4", "RPM Limit 2", Parameter.ECUDataType.ECUInteger, New Single() {0, 0, 1.2E+08F}, 1, 1, "F0", Nothing)
-        Dim RPMLimit3 As New Parameter("2BA6", "RPM Limit 3", Parameter.ECUDataType.ECUInteger, New Single() {0, 0, 1.2E+08F}, 1, 1, "F0", Nothing)
-        Dim RPMLimit4 As New Parameter("2BA8", "RPM Limit 4", Parameter.ECUDataType.ECUInteger, New Single() {0, 0, 1.2E+08F}, 1, 1, "F0", Nothing)
-        Dim RPMLimit5 As New Parameter("2BAA", "RPM Limit 5", Parameter.ECUDataType.ECUInteger, New Single() {0, 0, 1.2E+08F}, 1, 1, "F0", Nothing)
+        Dim RPMLimit1 As New Parameter("2BAE", "RPM Limit 1", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 1.2E+08F}, 1, 1, "F0", Nothing)
+        Dim RPMLimit2 As New Parameter("2BA4", "RPM Limit 2", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 1.2E+08F}, 1, 1, "F0", Nothing)
+        Dim RPMLimit3 As New Parameter("2BA6", "RPM Limit 3", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 1.2E+08F}, 1, 1, "F0", Nothing)
+        Dim RPMLimit4 As New Parameter("2BA8", "RPM Limit 4", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 1.2E+08F}, 1, 1, "F0", Nothing)
+        Dim RPMLimit5 As New Parameter("2BAA", "RPM Limit 5", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 1.2E+08F}, 1, 1, "F0", Nothing)
         Dim SpeedLimit1 As New Parameter("16c7", "Speed Limit 1", Parameter.ECUDataType.ECUSingle, New Single() {1.243F, 0, 0}, 1, 1, "F0", Nothing)
         Dim SpeedLimit2 As New Parameter("16c8", "Speed Limit 2", Parameter.ECUDataType.ECUSingle, New Single() {1.243F, 0, 0}, 1, 1, "F0", Nothing)
         Dim SpeedLimit3 As New Parameter("16c9", "Speed Limit 3", Parameter.ECUDataType.ECUSingle, New Single() {1.243F, 0, 0}, 1, 1, "F0", Nothing)
@@ -161,7 +161,7 @@ Public Class Subaru978
         Dim BurstOverBoostGains As New Parameter("2b5c", "Burst Over Boost Gains", Parameter.ECUDataType.ECUSingle, New Single() {0.3922F, 0, 0}, 4, 1, "F1", Nothing)
         ' 64 ECUInteger cells at two bytes each take 0x1080 to 0x10FF, ending just before
         ' FuelEngSpeedAxis at 0x1100. A longer curve would run into the fuel axes.
-        Dim MAFCurve As New Parameter("1080", "MAF Curve (MAF Voltage)", Parameter.ECUDataType.ECUInteger, converter, 1, 64, MAFSig)
+        Dim MAFCurve As New Parameter("1080", "MAF Curve (MAF Voltage)", Parameter.ECUDataType.ECUDouble, converter, 1, 64, MAFSig)
         ' The 16 cells step by 12.5 RPM, so raw 80 is 1000 RPM.
         Dim IdleSpeedTarget As New Parameter("1A70", "Engine Speed Target at Idle (Coolant Temp)", Parameter.ECUDataType.ECUSingle, New Single() {12.5F, 0, 0}, 16, 1, "F0", CoolantTemp)
         Dim ReInjectionParam As New Parameter("1E70", "ReInjection (Coolant Temp)", Parameter.ECUDataType.ECUSingle, New Single() {25, 0, 0}, 16, 1, "F0", CoolantTemp)
@@ -184,7 +184,7 @@ Public Class Subaru978
         ' 8 by 8 ECUInteger cells at two bytes each take 0x0E00 to 0x0E7F, so KnockRetard can
         ' start at 0x0E80. 3.0517578E-05 is 1/32768, the same step as InjectorScaleParam and
         ' PerMapFuelScaleParam.
-        Dim FuellingTrim As New Parameter("0e00", "Fuelling Trim (AFR)", Parameter.ECUDataType.ECUInteger, New Single() {3.0517578E-05F, 0, 0}, 8, 8, "F2", Nothing)
+        Dim FuellingTrim As New Parameter("0e00", "Fuelling Trim (AFR)", Parameter.ECUDataType.ECUDouble, New Single() {3.0517578E-05F, 0, 0}, 8, 8, "F2", Nothing)
         Dim TrimEngSpeedAxis As New Parameter("1680", "Engine Speed (RPM)(Trim)", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 8, 1, "F0", EngSpeed)
         Dim TrimLoadAxis As New Parameter("1688", "Engine Load ()(Trim)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 8, "F0", EngineLoad)
 
@@ -556,14 +556,14 @@ Public Class Subaru978
             .Add(FuelEnrichment)
         End With
 
-        ' CEL receives the map-switch pulse length first, then whatever ssmObjects.c(True)
+        ' CEL receives the map-switch pulse length first, then whatever ssmObjects.CreateSSMUserObject(True)
         ' returns.
         Dim ssmObjects As CreateSSMUserObject9798
         Dim CEL As New TreeObject("CEL")
         With CEL
             .Add(CELMapSwitching)
             ssmObjects = New CreateSSMUserObject9798
-            .Add(ssmObjects.c(True))
+            .Add(ssmObjects.CreateSSMUserObject(True))
         End With
 
         Dim MapSwitching As New TreeObject("Map Switching")
@@ -582,7 +582,7 @@ Public Class Subaru978
         ' 
         ' ###########################################################################
 
-        Dim SSMLogTable As New Parameter("4080", "SSM Log Table", Parameter.ECUDataType.ECUInteger, New Single() {1, 0, 0}, 128, 1, "F0", Nothing)
+        Dim SSMLogTable As New Parameter("4080", "SSM Log Table", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 128, 1, "F0", Nothing)
         ' 128 ECUInteger entries start at 4080. At two bytes each they run to 0x417F.
         Dim TableLogger As New UserObject("Table Logger", UserObject.UserObjectType.LogParam, False)
         TableLogger.Add(SSMLogTable)
@@ -696,8 +696,8 @@ Public Class Subaru978
         Dim ExIOFlagsInv As New Parameter("0B4B", "EXIO_USER_DI_FLAGS_NINV", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
         Dim ExIOFlags As New Parameter("0B4C", "EXIO_DI_FLAGS", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
         Dim TCTimerCountParam As New Parameter("0B4D", "ELC_TC_TIMER_COUNT", Parameter.ECUDataType.ECUSingle, New Single() {0.01F, 0, 0}, 1, 1, "F2", Nothing)
-        Dim LCCentreRPM As New Parameter("0B4f", "ELC_LC_LAUNCH_CENTRE_RPM", Parameter.ECUDataType.ECUInteger, New Single() {3.125F, 0, 0}, 1, 1, "F2", Nothing)
-        Dim FFSCentreRPM As New Parameter("0B50", "ELC_FFS_LAUNCH_CENTRE_RPM", Parameter.ECUDataType.ECUInteger, New Single() {3.125F, 0, 0}, 1, 1, "F2", Nothing)
+        Dim LCCentreRPM As New Parameter("0B4f", "ELC_LC_LAUNCH_CENTRE_RPM", Parameter.ECUDataType.ECUDouble, New Single() {3.125F, 0, 0}, 1, 1, "F2", Nothing)
+        Dim FFSCentreRPM As New Parameter("0B50", "ELC_FFS_LAUNCH_CENTRE_RPM", Parameter.ECUDataType.ECUDouble, New Single() {3.125F, 0, 0}, 1, 1, "F2", Nothing)
         Dim LCDemandBoostTarget As New Parameter("0B54", "ELC_LC_DEMAND_BOOST_TARGET", Parameter.ECUDataType.ECUSingle, boostConversion, 1, 1, Nothing)
 
         ' Motorsport calibration
@@ -705,8 +705,8 @@ Public Class Subaru978
         ' 1.2430081 is practically the 1.243 factor used by the Speed Limit entries.
         Dim VSArmThreshParam As New Parameter("1500", "Vehicle Speed Arm Threshold", Parameter.ECUDataType.ECUSingle, New Single() {1.2430081F, 0, 0}, 1, 1, "F0", Nothing)
         Dim VSTCThreshParam As New Parameter("1501", "Vehicle Speed Torque Control Threshold", Parameter.ECUDataType.ECUSingle, New Single() {1.2430081F, 0, 0}, 1, 1, "F0", Nothing)
-        Dim LCMinEngSpdParam As New Parameter("1502", "Launch Control Min engine speed", Parameter.ECUDataType.ECUInteger, New Single() {3.125F, 0, 0}, 1, 1, "F0", Nothing)
-        Dim LCMaxEngSpdParam As New Parameter("1504", "Launch Control Max engine speed", Parameter.ECUDataType.ECUInteger, New Single() {3.125F, 0, 0}, 1, 1, "F0", Nothing)
+        Dim LCMinEngSpdParam As New Parameter("1502", "Launch Control Min engine speed", Parameter.ECUDataType.ECUDouble, New Single() {3.125F, 0, 0}, 1, 1, "F0", Nothing)
+        Dim LCMaxEngSpdParam As New Parameter("1504", "Launch Control Max engine speed", Parameter.ECUDataType.ECUDouble, New Single() {3.125F, 0, 0}, 1, 1, "F0", Nothing)
         ' 0.39215687 is 100/255, so raw 255 reads 100.0. The LC and TC percent tables below use
         ' the same factor.
         Dim PcMinMaxLCEngSpdParam As New Parameter("1506", "Pc Min Max LC Eng Spd", Parameter.ECUDataType.ECUSingle, New Single() {0.39215687F, 0, 0}, 1, 1, "F1", Nothing)
@@ -720,10 +720,10 @@ Public Class Subaru978
         Dim TCRetardOverParam As New Parameter("152D", "TC Ignition Retard Angle Over Target", Parameter.ECUDataType.ECUSingle, New Single() {1, -65, 0}, 1, 1, "F0", Nothing)
         Dim LCBoostTargetParam As New Parameter("152E", "LC Boost Target (Bar)", Parameter.ECUDataType.ECUSingle, boostConversion, 1, 1, Nothing)
         Dim TCFFSBoostDeltaParam As New Parameter("152F", "TC FFS Boost Delta (Bar)", Parameter.ECUDataType.ECUSingle, boostConversion, 1, 1, Nothing)
-        Dim ALSICVOverrideParam As New Parameter("2770", "ALS ICV Override", Parameter.ECUDataType.ECUInteger, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)
+        Dim ALSICVOverrideParam As New Parameter("2770", "ALS ICV Override", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)
         Dim ExIOUserBitThreshParam As New Parameter("1507", "EXIO_USER_BIT_THRESH", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)
         Dim SwitchMaskInvertParam As New Parameter("1508", "SwitchMaskInvert", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)
-        Dim ExIOUserBitAddrParam As New Parameter("150E", "EXIO_USER_BIT_ADDR", Parameter.ECUDataType.ECUInteger, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)
+        Dim ExIOUserBitAddrParam As New Parameter("150E", "EXIO_USER_BIT_ADDR", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)
         Dim LCSwitchMaskParam As New Parameter("1509", "Launch Control Switch Mask", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)
         Dim FSSwitchMaskParam As New Parameter("150A", "Flat Foot Shift Switch Mask", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)
         Dim ALSSwitchMaskParam As New Parameter("150B", "Anti Lag Switch Mask", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0", Nothing)

@@ -1,0 +1,4 @@
+' PLACEHOLDER
+Public Class AutoDetectSerialProtocol
+    Inherits FTSerialProtocol
+End Class
