@@ -1,20 +1,22 @@
 #!/usr/bin/env bash
-# Builds the program and its tests, then runs the tests under Mono and Xvfb.
+# Builds the program and its tests, then runs the tests under Mono and Xvfb. Each test class
+# (tests/MELTADOR.Tests/<Class>.vb) runs in a process of its own: a fresh start of the program,
+# since a session, once online or offline, stays so until the program ends.
 set -eu
 cd "$(dirname "$0")/.."
 dotnet build tests/MELTADOR.Tests -nologo -v q
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
 export MONO_IOMAP=all
-rm -f tests/results.xml
-set +e
-xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
-  tests/MELTADOR.Tests/bin/Debug/net48/MELTADOR.Tests.dll -noshadow -parallel none -xml tests/results.xml "$@" 2>&1 |
-  grep -v -e '^  at ' -e 'ThreadAbortException' -e 'Finalization of domain' -e 'NullReferenceException: Object reference not set to an instance of an object$'
-set -e
-[ -f tests/results.xml ] || { echo "no test results"; exit 1; }
-line=$(grep -o '<assembly [^>]*>' tests/results.xml)
-passed=$(echo "$line" | sed 's/.* passed="\([0-9]*\)".*/\1/')
-failed=$(echo "$line" | sed 's/.* failed="\([0-9]*\)".*/\1/')
-errors=$(echo "$line" | sed 's/.* errors="\([0-9]*\)".*/\1/')
+rm -rf tests/results; mkdir -p tests/results
+for file in tests/MELTADOR.Tests/*Tests.vb; do
+  class=$(basename "$file" .vb)
+  xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
+    tests/MELTADOR.Tests/bin/Debug/net48/MELTADOR.Tests.dll -noshadow -parallel none \
+    -class "MELTADOR.Tests.$class" -xml "tests/results/$class.xml" "$@" 2>&1 |
+    grep -v -e '^  at ' -e 'ThreadAbortException' -e 'Finalization of domain' -e 'NullReferenceException: Object reference not set to an instance of an object$' || true
+done
+count() { cat tests/results/*.xml 2>/dev/null | grep -o "<assembly [^>]* $1=\"[0-9]*\"" | sed 's/.*="\([0-9]*\)"/\1/' | awk '{s+=$1} END {print s+0}'; }
+passed=$(count passed); failed=$(count failed); errors=$(count errors)
+ran=$(ls tests/results | wc -l); classes=$(ls tests/MELTADOR.Tests/*Tests.vb | wc -l)
 echo "$passed passed, $failed failed"
-[ "$failed" = 0 ] && [ "$errors" = 0 ] && [ "$passed" -gt 0 ]
+[ "$ran" = "$classes" ] && [ "$failed" = 0 ] && [ "$errors" = 0 ] && [ "$passed" -gt 0 ]
