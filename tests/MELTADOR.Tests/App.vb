@@ -26,6 +26,8 @@ Public Module App
                 UiThread.SetApartmentState(Threading.ApartmentState.STA)
                 UiThread.Start()
                 Shown.WaitOne()
+                ' The test run ends as a user ends the program: Exit closes the window, which ends the session.
+                AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() OnUi(Sub() MainWindow.Close())
             End If
             Return MainWindow
         End Get
