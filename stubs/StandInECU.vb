@@ -45,7 +45,7 @@ Public Class StandInECU
                 If Sent.Length = 4 Then Return Write(Sent(1), Sent(2), Sent(1) * 256 + Sent(2), Sent(3))
             Case &H3A
                 'The 97/98 framing carries a 0 before the value
-                If IsELRALIX And Sent.Length = If(Is9798, 5, 4) Then Return Write(Sent(1), Sent(2), MapAddress(Sent(1), Sent(2), 0), Sent(Sent.Length - 1))
+                If IsELRALIX And Sent.Length = If(Is9798, 5, 4) Then Return Write(Sent(1), Sent(2), MapAddress(Sent(1), Sent(2)), Sent(Sent.Length - 1))
         End Select
         Return Repeat()
     End Function
@@ -66,7 +66,7 @@ Public Class StandInECU
         ElseIf Count > 0 And If(Is9798, High = &HFF, High = &H20 And Low = 0) Then
             Return TableLog(High, Low, Count)
         Else
-            Return ReadAt(High, Low, MapAddress(High, Low, Count), Count)
+            Return ReadAt(High, Low, MapAddress(High, Low), Count)
         End If
     End Function
 
@@ -108,18 +108,17 @@ Public Class StandInECU
 
     ''' <summary>
     ''' The image address an ELRALIX framing names. 97/98: 0x1000-0x2FFF go with 0x80 (map 1) or
-    ''' 0xC0 (map 2) added to the high byte. 92/96: above 0x7FFF with 0x10 added, and block reads
-    ''' (Count above 0) below 0x1E00 with 0x20 added.
+    ''' 0xC0 (map 2) added to the high byte. 92/96: above 0x7FFF with 0x10 added; other high bytes
+    ''' are taken as they are (a block read below 0x1E00, sent with 0x20 added, names the same bytes
+    ''' as one from 0x2000 on, and is answered from there).
     ''' </summary>
-    Private Function MapAddress(ByVal High As Byte, ByVal Low As Byte, ByVal Count As Byte) As Integer
+    Private Function MapAddress(ByVal High As Byte, ByVal Low As Byte) As Integer
         Dim H As Integer = High
         If Is9798 Then
             If H >= &H90 And H <= &HAF Then H -= &H80
             If H >= &HD0 And H <= &HEF Then H -= &HC0
         ElseIf H >= &H90 Then
             H -= &H10
-        ElseIf Count > 0 And H >= &H20 And H <= &H3D Then
-            H -= &H20
         End If
         Return H * 256 + Low
     End Function
