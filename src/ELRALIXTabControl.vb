@@ -113,6 +113,70 @@ Partial Public Class ELRALIXTabControl
 End Class
 
 Partial Public Class ELRALIXTabControl
+    ''' <summary>
+    ''' Selecting "Add Page" (the last tab) inserts a new page before it and selects that page. While
+    ''' PopulateTabs fills the strip, "Add Page" is selected before every name has its page, and no
+    ''' page is added then. Selecting any other page stores and closes the open windows and opens
+    ''' the saved views of that page where they were.
+    ''' </summary>
     Private Sub me_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+        Dim NewIndex As Integer = SelectedIndex
+        Dim PageName As String
+        Dim UserObj As UserObject
+        Dim View As Form
+
+        If NewIndex = TabPages.Count - 1 And NewIndex = TabData.TabViewNames.Count Then
+            ' Named as the first page is, by its place in the strip.
+            PageName = "Page " & (NewIndex + 1)
+            TabPages.Insert(NewIndex, PageName)
+            TabData.TabViewNames.Insert(NewIndex, PageName)
+            ' The insert may already have moved the selection onto the new page, and then this
+            ' raises no event; the new page's views are opened below in either case.
+            SelectedIndex = NewIndex
+        End If
+        If NewIndex < TabPages.Count - 1 Then
+            UpdateStoredTabData()
+            CloseAllOpenForms()
+            ' Each saved view opens as its opener opens it, and keeps its saved ViewData.
+            For Each SavedView As ViewData In TabData.TabViewDataColl
+                If SavedView.Tab = NewIndex Then
+                    UserObj = ParameterSpace.Definition.GetUserObjectbyName(SavedView.Name)
+                    View = Nothing
+                    If SavedView.Type = GetType(ELRALIXLogView).FullName Then
+                        ' CloseAllOpenForms only hid it, so the hidden one is shown again.
+                        For Each OpenView As Form In Form1.MdiChildren
+                            If TypeOf OpenView Is ELRALIXLogView AndAlso OpenView.Tag Is UserObj Then View = OpenView
+                        Next
+                        If View Is Nothing Then
+                            View = New ELRALIXLogView(UserObj)
+                            UserObj.AddView(View)
+                        End If
+                    ElseIf SavedView.Type = GetType(ELRALIXDigitalLogView).FullName Then
+                        View = New ELRALIXDigitalLogView(UserObj)
+                    Else
+                        If Not UserObj.Loaded Then ParameterSpace.Definition.LoadUserObject(UserObj)
+                        Select Case SavedView.Type
+                            Case GetType(GridViewObject).FullName
+                                View = New GridViewObject(UserObj)
+                                UserObj.AddView(View)
+                                View.Font = New System.Drawing.Font("Times New Roman", 12.75!, _
+                                System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+                            Case GetType(ELRALIXChartView).FullName
+                                View = New ELRALIXChartView(UserObj)
+                                UserObj.AddView(View)
+                            Case GetType(ESLSSMErrorView).FullName
+                                View = New ESLSSMErrorView(UserObj)
+                            Case GetType(ELRALIXByteSelectView).FullName
+                                View = New ELRALIXByteSelectView(UserObj)
+                        End Select
+                    End If
+                    View.MdiParent = Form1
+                    View.StartPosition = FormStartPosition.Manual
+                    View.Show()
+                    View.Location = SavedView.Postion
+                    View.Size = SavedView.Size
+                End If
+            Next
+        End If
     End Sub
 End Class

@@ -509,6 +509,8 @@ Public Class Form1
                 ParameterSpace.TabData.Defn = XMLFile.Defn
                 TabControl1.CloseAllOpenForms()
                 TabControl1.PopulateTabs()
+                ' From no selection, so that the first page's views open also when it was selected.
+                TabControl1.SelectedIndex = -1
                 TabControl1.SelectedIndex = 0
 
             Else
