@@ -36,39 +36,24 @@ Public Class AutoMarkerTests
 
     <Fact>
     Public Sub RecordedLineWithTheCounterChangedMarksTheTraceCellOfAnAutoMarkGrid()
-        ' Offline on the 97/98 Impreza definition, as ECUDefinitionSelect chooses it.
-        OnUi(Sub()
-                 Main.LoadViewToolStripMenuItem.PerformClick()
-                 MELTADOR.My.MyProject.Forms.ECUDefinitionSelect.ECUDefSelList.Items(1).Selected = True
-                 MELTADOR.My.MyProject.Forms.ECUDefinitionSelect.ECUDefSelButton.PerformClick()
-             End Sub)
-        Dim Map As UserObject = OnUi(Function() FindThreeDMap(Main.ESLTV.Nodes))
-        Dim Grid As ELRALIXDataGridView = OnUi(Function()
-                                                   GetType(ELRALIXTreeView).GetMethod("OpenObjectWindow", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main.ESLTV, New Object() {Map})
-                                                   CType(Map.GetGrid(), GridViewObject).AutoMarkTraceBtn.PerformClick()
-                                                   Return CType(ParameterSpace.Definition.GetAllDGVs(), List(Of ELRALIXDataGridView)).First(Function(D) D.RowCount > 1 And D.ColumnCount > 1)
-                                               End Function)
+        GoOffline()
+        Dim Knock As Integer = CType(ParameterSpace.Definition.GetParameter("Knock Event Counter"), Parameter).GetNumericAddress
+        Dim Map As GridViewObject = OpenMap(0, 0)
+        OnUi(Sub() Map.AutoMarkTraceBtn.PerformClick())
+        Dim Grid As ELRALIXDataGridView = OnUi(Function() CType(ParameterSpace.Definition.GetAllDGVs(), List(Of ELRALIXDataGridView)).First(Function(D) D.RowCount > 1 And D.ColumnCount > 1))
         OnUi(Sub() Grid.UpdateMainMapTrace(2, 3))
 
         Dim Store As DLStoreReplay = ECUHardware.DataLog.LogStore
         OnUi(Sub() Store.UIPressRecordAdHoc())
-        Store.SubmitLogLine(Line(0, 1))
-        Store.SubmitLogLine(Line(0, 1))
-        Store.SubmitLogLine(Line(0, 2))
+        For Each Value As Byte In New Byte() {1, 1, 2}
+            Dim NewLine As New LogLine
+            NewLine.AddLogEntry(Knock, Value, True)
+            Store.SubmitLogLine(NewLine)
+        Next
         OnUi(Sub() Store.UIPressStop())
 
         ' Moved off, the cell keeps the mark's colour rather than the trail's.
         OnUi(Sub() Grid.UpdateMainMapTrace(0, 0))
         Assert.Equal(UserPreferences.UserColours.GetMarkColour(), OnUi(Function() Grid.Rows(3).Cells(2).Style.BackColor))
     End Sub
-
-    Private Shared Function FindThreeDMap(Nodes As TreeNodeCollection) As UserObject
-        For Each Node As TreeNode In Nodes
-            Dim Candidate As UserObject = TryCast(Node.Tag, UserObject)
-            If Candidate IsNot Nothing AndAlso Candidate.Type = UserObject.UserObjectType.ThreeDMap Then Return Candidate
-            Candidate = FindThreeDMap(Node.Nodes)
-            If Candidate IsNot Nothing Then Return Candidate
-        Next
-        Return Nothing
-    End Function
 End Class

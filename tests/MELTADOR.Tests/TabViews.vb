@@ -1,5 +1,5 @@
-' Steps the tab tests share: offline on a definition chosen as ECUDefinitionSelect chooses it, a map
-' opened by a click on its node in the main tree, and the end of the program.
+' Steps the tab tests share: offline on a definition chosen as ECUDefinitionSelect chooses it, and a map
+' opened by a click on its node in the main tree.
 Public Module TabViews
     Public Sub GoOffline()
         OnUi(Sub()
@@ -32,9 +32,4 @@ Public Module TabViews
     Public Function OpenWindows() As String()
         Return OnUi(Function() Main.MdiChildren.Where(Function(View) View.Visible).Select(Function(View) CType(View.Tag, UserObject).Name & " at " & View.Location.ToString()).ToArray())
     End Function
-
-    ' Closes the main window as the user does, which ends the offline session and its threads.
-    Public Sub CloseProgram()
-        OnUi(Sub() Main.Close())
-    End Sub
 End Module
