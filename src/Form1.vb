@@ -360,7 +360,7 @@ Public Class Form1
         Return bar
     End Function
 
-    Private Sub NewToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NewToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewToolStripButton.Click
         If Not (ECUHardware.Version.IsMemoryMapInitialised) Then
             ECUDefinitionSelect.Visible = True
         End If
