@@ -1,0 +1,170 @@
+' The offline mapping jobs on one definition (Impreza97_8), chosen once through User Views > Load
+' View; each test opens what it needs from the tree.
+Public Class OfflineMappingTests
+    Implements IClassFixture(Of ExitAfterwards)
+
+    Public Sub New()
+        ChooseDefinition(1)
+    End Sub
+
+    ''' <summary>
+    ''' A click on the map's node in the main tree, as the user opens it; returns the map's object.
+    ''' </summary>
+    Private Function Open(ByVal Name As String) As UserObject
+        Return OnUi(Function()
+                        Dim Node As TreeNode = Main.ESLTV.Nodes.Cast(Of TreeNode)().SelectMany(Function(Root) Root.Nodes.Cast(Of TreeNode)()).First(Function(Child) Child.Text = Name)
+                        Raise(Main.ESLTV, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(Node, MouseButtons.Left, 1, 0, 0))
+                        Return CType(Node.Tag, UserObject)
+                    End Function)
+    End Function
+
+    Private Function Grid(ByVal Map As Parameter) As ELRALIXDataGridView
+        Return OnUi(Function() Map.ParamdataStore.iViewUpdate.OfType(Of ELRALIXDataGridView)().First())
+    End Function
+
+    <Fact>
+    Public Sub EditedCellReachesStoreAndMemoryAndUndoes()
+        Dim Map As Parameter = ParameterSpace.Definition.GetParameter("Fuelling (AFR)")
+        Open("Fuel Map")
+        Dim View As ELRALIXDataGridView = Grid(Map)
+        Dim Address As Integer = Map.GetNumericAddress() + 2 * Map.SizeY + 3
+        Assert.True(WaitFor(Function() Map.ParamdataStore.IsDataLoaded()))
+        Dim Before As Integer = OnUi(Function() Map.ParamdataStore.GetData(2, 3))
+        OnUi(Sub()
+                 View.CurrentCell = View.Rows(3).Cells(2)
+                 View.BeginEdit(True)
+                 View.EditingControl.Text = "10.0"
+                 View.EndEdit()
+             End Sub)
+        Assert.Equal(188, OnUi(Function() Map.ParamdataStore.GetData(2, 3)))
+        Dim Memory As Func(Of Integer) = Function()
+                                              Dim Value As Byte
+                                              ECUHardware.Memory.GetKnownMemory(Address, Value)
+                                              Return Value
+                                          End Function
+        Assert.True(WaitFor(Function() Memory() = 188))
+        OnUi(Sub() Main.UndoToolStripMenuItem.PerformClick())
+        Assert.Equal(Before, OnUi(Function() Map.ParamdataStore.GetData(2, 3)))
+        Assert.True(WaitFor(Function() Memory() = Before))
+        OnUi(Sub() Main.RedoToolStripMenuItem.PerformClick())
+        Assert.Equal(188, OnUi(Function() Map.ParamdataStore.GetData(2, 3)))
+        Assert.True(WaitFor(Function() Memory() = 188))
+    End Sub
+
+    <Fact>
+    Public Sub GraphButtonOpensTheChart()
+        Dim Map As UserObject = Open("Boost Limit")
+        OnUi(Sub() CType(Map.GetGrid(), GridViewObject).Graph.PerformClick())
+        Assert.True(OnUi(Function() Main.MdiChildren.OfType(Of ELRALIXChartView)().Any(Function(Chart) Chart.Text = "Boost Limit" AndAlso Chart.Chart1.Series(0).Points.Count = 16)))
+    End Sub
+
+    <Fact>
+    Public Sub GridMenuActsOnEveryOpenGrid()
+        Open("Fuel Map")
+        Open("Boost Limit")
+        Dim Map As ELRALIXDataGridView = Grid(ParameterSpace.Definition.GetParameter("Fuelling (AFR)"))
+        Dim Grids As List(Of ELRALIXDataGridView) = OnUi(Function() CType(ParameterSpace.Definition.GetAllDGVs(), List(Of ELRALIXDataGridView)))
+        Assert.True(Grids.Count >= 4)
+        OnUi(Sub() Main.TraceOffToolStripMenuItem.PerformClick())
+        Assert.Equal("Trace On", Main.TraceOffToolStripMenuItem.Text)
+        Assert.True(Grids.All(Function(View) Not View.TraceOn))
+        OnUi(Sub() Main.TraceOffToolStripMenuItem.PerformClick())
+        Assert.Equal("Trace Off", Main.TraceOffToolStripMenuItem.Text)
+        Assert.True(Grids.All(Function(View) View.TraceOn))
+        OnUi(Sub() Main.TrailOnToolStripMenuItem.PerformClick())
+        Assert.Equal("Trail On", Main.TrailOnToolStripMenuItem.Text)
+        Assert.True(Grids.All(Function(View) Not View.TrailOn))
+        OnUi(Sub() Main.TrailOnToolStripMenuItem.PerformClick())
+        Assert.Equal("Trail Off", Main.TrailOnToolStripMenuItem.Text)
+        Assert.True(Grids.All(Function(View) View.TrailOn))
+        ' A trace that moves leaves a trail on the cell it left; Clear Trail takes it off.
+        Dim Trail As Drawing.Color = UserPreferences.UserColours.GetTrailColour()
+        OnUi(Sub()
+                 Map.UpdateMainMapTrace(0, 0)
+                 Map.UpdateMainMapTrace(1, 1)
+             End Sub)
+        Assert.Equal(Trail, OnUi(Function() Map.Rows(0).Cells(0).Style.BackColor))
+        OnUi(Sub() Main.ClearTrailToolStripMenuItem.PerformClick())
+        Assert.NotEqual(Trail, OnUi(Function() Map.Rows(0).Cells(0).Style.BackColor))
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheVersion()
+        Main.BeginInvoke(New Action(Sub() Main.AboutToolStripMenuItem.PerformClick()))
+        Assert.Equal("ELRALIX Live Mapping Utility Version : " & GetType(Form1).Assembly.GetName().Version.ToString() & Chr(13) & "Copyright ELRALIX 2011", CloseMessageBox())
+    End Sub
+
+    Private Function Values(ByVal Description As String) As Integer()
+        Dim Store As ParamDataStore = CType(ParameterSpace.Definition.GetParameter(Description), Parameter).ParamdataStore
+        Return OnUi(Function() Enumerable.Range(0, Store.iParam.SizeX * Store.iParam.SizeY).Select(Function(Cell) Store.GetData(Cell Mod Store.iParam.SizeX, Cell \ Store.iParam.SizeX)).ToArray())
+    End Function
+
+    ''' <summary>
+    ''' File > Load with the file chosen: returns the UserObjectSelect dialog it shows.
+    ''' </summary>
+    Private Function LoadFile(ByVal FileName As String) As UserObjectSelect
+        Main.BeginInvoke(New Action(Sub()
+                                        Main.OpenFileDialog1.FileName = FileName
+                                        Raise(Main.OpenFileDialog1, "OnFileOk", New ComponentModel.CancelEventArgs())
+                                    End Sub))
+        Dim Dialog As UserObjectSelect = Nothing
+        Assert.True(WaitFor(Function()
+                                Dialog = Application.OpenForms.OfType(Of UserObjectSelect)().FirstOrDefault()
+                                Return Dialog IsNot Nothing
+                            End Function))
+        Return Dialog
+    End Function
+
+    <Fact>
+    Public Sub SavedFileLoadsTheChosenValidObjects()
+        Dim FileName As String = IO.Path.Combine(IO.Path.GetTempPath(), "OfflineMappingTests.txt")
+        Assert.True(WaitFor(Function() ECUHardware.Memory.IsBkgdlDone(), 30000))
+        OnUi(Sub()
+                 Main.SaveFileDialog1.FileName = FileName
+                 Raise(Main.SaveFileDialog1, "OnFileOk", New ComponentModel.CancelEventArgs())
+             End Sub)
+        Dim Lines As List(Of String) = IO.File.ReadAllLines(FileName).ToList()
+        Assert.Equal(New String() {"ELRALIX Parameter File", "Version: 1.0", "Definition: Impreza97_8", "ELRALIXVersion: 0.6", "SSMVersion: A30113"}, Lines.Take(5))
+        Assert.StartsWith("DateStamp: ", Lines.Last())
+        Dim Writable As IEnumerable(Of String) = CType(ParameterSpace.Definition.GetUserObjects(), Collection).Cast(Of UserObject)().Where(Function(Item) Not Item.ReadOnlyObj AndAlso Item.Type <> UserObject.UserObjectType.LogParam AndAlso Item.Name <> "Total Ignition Map").Select(Function(Item) "Object: " & Item.Name)
+        Assert.Equal(Writable, Lines.Where(Function(Line) Line.StartsWith("Object: ")))
+        Dim FuelMap As Integer() = Values("Fuelling (AFR)")
+        Assert.Equal(String.Join(", ", FuelMap.Take(16)), Lines(Lines.IndexOf("Parameter: Fuelling (AFR)") + 1))
+
+        ' Edited: Fuel Enrichment (to be chosen), Idle (left unchosen), Fuel Map (a value out of range).
+        Lines(Lines.IndexOf("Parameter: Fuel Enrichment (IAT)") + 1) = String.Join(", ", Enumerable.Repeat(100, 16))
+        Lines(Lines.IndexOf("Parameter: Engine Speed Target at Idle (Coolant Temp)") + 1) = String.Join(", ", Enumerable.Repeat(50, 16))
+        Lines(Lines.IndexOf("Parameter: Fuelling (AFR)") + 1) = "300, " & String.Join(", ", Enumerable.Repeat(77, 15))
+        IO.File.WriteAllLines(FileName, Lines)
+        Dim Idle As Integer() = Values("Engine Speed Target at Idle (Coolant Temp)")
+        Dim Dialog As UserObjectSelect = LoadFile(FileName)
+        Dim Marked As Drawing.Color = Nothing
+        Dim Chosen As String() = OnUi(Function()
+                                          Marked = Dialog.UserObjectListView.FindItemWithText("Fuel Map").ForeColor
+                                          Dialog.ClearAllBtn.PerformClick()
+                                          Dialog.UserObjectListView.FindItemWithText("Fuel Map").Checked = True
+                                          Dialog.UserObjectListView.FindItemWithText("Fuel Enrichment").Checked = True
+                                          Dim Checked As String() = Dialog.UserObjectListView.CheckedItems.Cast(Of ListViewItem)().Select(Function(Item) Item.Text).ToArray()
+                                          Dialog.ParamSelectButton.PerformClick()
+                                          Return Checked
+                                      End Function)
+        Assert.Equal(Drawing.Color.Gray, Marked)
+        Assert.Equal(New String() {"Fuel Enrichment"}, Chosen)
+        Assert.Equal(Enumerable.Repeat(100, 16), Values("Fuel Enrichment (IAT)"))
+        Assert.Equal(Idle, Values("Engine Speed Target at Idle (Coolant Temp)"))
+        Assert.Equal(FuelMap, Values("Fuelling (AFR)"))
+    End Sub
+
+    <Fact>
+    Public Sub ErrorTableShowsLoadedErrorBytesAsCodes()
+        Dim FileName As String = IO.Path.Combine(IO.Path.GetTempPath(), "OfflineMappingErrors.txt")
+        IO.File.WriteAllLines(FileName, {"ELRALIX Parameter File", "Version: 1.0", "Definition: Impreza97_8", "Object: SSM Error Table", "Parameter: 92B Errors", "5", "", "Parameter: DD4 Errors", "1", ""})
+        Open("SSM Error Table")
+        Dim View As ESLSSMErrorView = OnUi(Function() Main.MdiChildren.OfType(Of ESLSSMErrorView)().First())
+        Dim Dialog As UserObjectSelect = LoadFile(FileName)
+        OnUi(Sub() Dialog.ParamSelectButton.PerformClick())
+        Assert.True(WaitFor(Function() View.lbCurrentCodes.Items.Count = 2 AndAlso View.lbStoredCodes.Items.Count = 1))
+        Assert.Equal(New String() {"(21) Engine Coolant Temperature Sensor Fault", "(23) Mass Air Flow Sensor Fault"}, OnUi(Function() View.lbCurrentCodes.Items.Cast(Of String)().ToArray()))
+        Assert.Equal("(21) Engine Coolant Temperature Sensor Fault", OnUi(Function() View.lbStoredCodes.Items(0)))
+    End Sub
+End Class
