@@ -36,7 +36,7 @@ Public Class AutoMarkerTests
 
     <Fact>
     Public Sub RecordedLineWithTheCounterChangedMarksTheTraceCellOfAnAutoMarkGrid()
-        GoOffline()
+        ChooseDefinition(0)
         Dim Knock As Integer = CType(ParameterSpace.Definition.GetParameter("Knock Event Counter"), Parameter).GetNumericAddress
         Dim Map As GridViewObject = OpenMap(0, 0)
         OnUi(Sub() Map.AutoMarkTraceBtn.PerformClick())

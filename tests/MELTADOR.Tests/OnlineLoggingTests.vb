@@ -24,8 +24,8 @@ Public Class OnlineLoggingTests
                      If Node.Checked Then Exit Sub
                      Node.EnsureVisible()
                      Dim Box As New MouseEventArgs(MouseButtons.Left, 1, Node.Bounds.Left - 8, Node.Bounds.Top + Node.Bounds.Height \ 2, 0)
-                     RaiseOn(Tree, "OnMouseDown", Box)
-                     RaiseOn(Tree, "OnMouseUp", Box)
+                     Raise(Tree, "OnMouseDown", Box)
+                     Raise(Tree, "OnMouseUp", Box)
                  End Sub)
         Next
         Assert.True(WaitFor(Function() Tree.RawDataStore.IsDataSynced(0, 0) And Tree.RawDataStore.IsDataSynced(1, 0) And Tree.RawDataStore.IsDataSynced(2, 0)))
@@ -45,7 +45,7 @@ Public Class OnlineLoggingTests
         StartOnline()
         OnUi(Sub()
                  Main.ESLTV.SelectedNode = FindNode(Main.ESLTV.Nodes, Name)
-                 RaiseOn(Main.ESLTV, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                 Raise(Main.ESLTV, "OnKeyDown", New KeyEventArgs(Keys.Enter))
              End Sub)
         Dim Grid As ELRALIXDataGridView = Nothing
         Assert.True(WaitFor(Function()

@@ -54,10 +54,4 @@ Public Module OnlineSession
         Assert.True(WaitFor(Function() ParameterSpace.Definition.IsCollectionLoaded AndAlso Main.ESLTVLog.Nodes.Count > 0))
     End Sub
 
-    ''' <summary>
-    ''' Raises a control's event through its protected On... method, as user input does.
-    ''' </summary>
-    Public Sub RaiseOn(ByVal Target As Object, ByVal OnEvent As String, ByVal Args As EventArgs)
-        Target.GetType().GetMethod(OnEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Target, New Object() {Args})
-    End Sub
 End Module

@@ -2,7 +2,7 @@
 Public Class TabPagesTests
     <Fact>
     Public Sub AddPageAddsPageTwoAndPagesSwapTheirWindows()
-        GoOffline()
+        ChooseDefinition(0)
         Dim Map As Form = OpenMap(0, 0)
         OnUi(Sub() Map.Location = New Drawing.Point(40, 30))
         OnUi(Sub() Main.TabControl1.SelectedIndex = 1)

@@ -4,7 +4,7 @@ Public Class TabViewFileTests
     Public Sub LoadViewBringsBackSavedPagesAndFirstPageWindows()
         Dim Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
         IO.Directory.CreateDirectory(Folder)
-        GoOffline()
+        ChooseDefinition(0)
         Dim Map As Form = OpenMap(0, 0)
         OnUi(Sub() Map.Location = New Drawing.Point(40, 30))
         OnUi(Sub() Main.TabControl1.SelectedIndex = 1)
