@@ -79,6 +79,18 @@ Public Module App
                     End Function)
     End Function
 
+    ''' <summary>
+    ''' Types Text into a grid cell, as the user edits it.
+    ''' </summary>
+    Public Sub EditCell(ByVal Grid As DataGridView, ByVal Row As Integer, ByVal Column As Integer, ByVal Text As String)
+        OnUi(Sub()
+                 Grid.CurrentCell = Grid.Rows(Row).Cells(Column)
+                 Grid.BeginEdit(True)
+                 Grid.EditingControl.Text = Text
+                 Grid.EndEdit()
+             End Sub)
+    End Sub
+
     ' Polls Condition on the UI thread until it holds or TimeoutMs passes.
     Public Function WaitFor(Condition As Func(Of Boolean), Optional TimeoutMs As Integer = 10000) As Boolean
         Dim Timer As Stopwatch = Stopwatch.StartNew()

@@ -28,12 +28,7 @@ Public Class OfflineMappingTests
         Dim Address As Integer = Map.GetNumericAddress() + 2 * Map.SizeY + 3
         Assert.True(WaitFor(Function() Map.ParamdataStore.IsDataLoaded()))
         Dim Before As Integer = OnUi(Function() Map.ParamdataStore.GetData(2, 3))
-        OnUi(Sub()
-                 View.CurrentCell = View.Rows(3).Cells(2)
-                 View.BeginEdit(True)
-                 View.EditingControl.Text = "10.0"
-                 View.EndEdit()
-             End Sub)
+        EditCell(View, 3, 2, "10.0")
         Assert.Equal(188, OnUi(Function() Map.ParamdataStore.GetData(2, 3)))
         Dim Memory As Func(Of Integer) = Function()
                                               Dim Value As Byte

@@ -59,12 +59,7 @@ Public Class OnlineLoggingTests
     Public Sub MapGridShowsTheEcuBytesAndWritesAnEdit()
         Dim Grid As ELRALIXDataGridView = OpenGrid("Load Limit")
         Assert.True(WaitFor(Function() CStr(Grid.Rows(0).Cells(2).Value) = "55.0"))
-        OnUi(Sub()
-                 Grid.CurrentCell = Grid.Rows(0).Cells(3)
-                 Grid.BeginEdit(True)
-                 Grid.EditingControl.Text = "60.0"
-                 Grid.EndEdit()
-             End Sub)
+        EditCell(Grid, 0, 3, "60.0")
         Assert.True(WaitFor(Function() D2XX_Unit_NET.ECU.Image(&H18B3) = 120))
         Assert.True(WaitFor(Function() Grid.Rows(0).Cells(3).Style.BackColor <> UserPreferences.UserColours.GetSyncColour() And Grid.IsDataSynced(3, 0)))
         Assert.Equal("60.0", OnUi(Function() CStr(Grid.Rows(0).Cells(3).Value)))

@@ -38,7 +38,7 @@ Public Module OnlineSession
                                               Dim Text As String = ""
                                               Dim Colour As Drawing.Color
                                               Dim Index As Integer
-                                              Protocol.InitialiseProtocol(D2XX_Unit_NET.CableSerialNumber & " at Port 1 (" & D2XX_Unit_NET.CableDescription & ")")
+                                              Protocol.InitialiseProtocol(ConnectionName)
                                               Window.RemoteNotifyMemoryInitialised(ParameterSpace.AppRunMode.OnlineMapping)
                                               Do
                                                   Protocol.ProcessData()

@@ -7,9 +7,10 @@ Public Module Session
         End Get
     End Property
 
+    ' The stand-in cable's entry as SelectSerialPortDlg lists it.
+    Public ReadOnly ConnectionName As String = D2XX_Unit_NET.CableSerialNumber & " at Port 1 (" & D2XX_Unit_NET.CableDescription & ")"
+
     Public Sub StartBehindCableCheck()
-        ' The stand-in cable's entry as SelectSerialPortDlg lists it.
-        Dim ConnectionName As String = D2XX_Unit_NET.CableSerialNumber & " at Port 1 (" & D2XX_Unit_NET.CableDescription & ")"
         Dim Flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
         Dim Target As CommsUI = Comms
         GetType(CommsUI).GetField("bConnectionMade", Flags).SetValue(Target, True)
