@@ -22,18 +22,6 @@ Partial Class ELRALIXLogView
         Me.TableLayoutPanel1.SuspendLayout()
         Me.SuspendLayout()
         '
-        'TrackBar1
-        '
-        Me.TrackBar1.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TrackBar1.Location = New System.Drawing.Point(182, 274)
-        Me.TrackBar1.Maximum = 100
-        Me.TrackBar1.Minimum = 1
-        Me.TrackBar1.Name = "TrackBar1"
-        Me.TrackBar1.RightToLeftLayout = True
-        Me.TrackBar1.Size = New System.Drawing.Size(174, 44)
-        Me.TrackBar1.TabIndex = 1
-        Me.TrackBar1.Value = 1
-        '
         'Chart1
         '
         ChartArea1.Name = "ChartArea1"
@@ -52,6 +40,18 @@ Partial Class ELRALIXLogView
         Me.Chart1.Size = New System.Drawing.Size(353, 265)
         Me.Chart1.TabIndex = 0
         Me.Chart1.Text = "Chart1"
+        '
+        'TrackBar1
+        '
+        Me.TrackBar1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TrackBar1.Location = New System.Drawing.Point(182, 274)
+        Me.TrackBar1.Maximum = 100
+        Me.TrackBar1.Minimum = 1
+        Me.TrackBar1.Name = "TrackBar1"
+        Me.TrackBar1.RightToLeftLayout = True
+        Me.TrackBar1.Size = New System.Drawing.Size(174, 44)
+        Me.TrackBar1.TabIndex = 1
+        Me.TrackBar1.Value = 1
         '
         'TrackBar2
         '

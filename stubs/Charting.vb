@@ -143,9 +143,11 @@ Namespace Global.System.Windows.Forms.DataVisualization.Charting
                 e.Graphics.DrawString(MaxY.ToString(), Font, Drawing.Brushes.Black, 2, Plot.Top)
                 e.Graphics.DrawString(MinY.ToString(), Font, Drawing.Brushes.Black, 2, Plot.Bottom - Font.Height)
                 Dim Line As Drawing.PointF() = Points.Select(Function(Point) New Drawing.PointF(CSng(Plot.Left + (Point.XValue - MinX) / (MaxX - MinX) * Plot.Width), CSng(Plot.Bottom - (Point.YValue - MinY) / (MaxY - MinY) * Plot.Height))).ToArray()
+                e.Graphics.SetClip(Plot)
                 Using Pen As New Drawing.Pen(Colour, 2)
                     If Line.Length > 1 Then e.Graphics.DrawLines(Pen, Line) Else e.Graphics.DrawEllipse(Pen, Line(0).X - 2, Line(0).Y - 2, 4, 4)
                 End Using
+                e.Graphics.ResetClip()
             Next
         End Sub
     End Class

@@ -41,6 +41,15 @@ Public Class OnlineLoggingTests
         Assert.True(WaitFor(Function() Main.ToolStripStatusLabel3.Text.StartsWith("Logging: ") And Main.ToolStripStatusLabel3.Text <> "Logging: Table"))
     End Sub
 
+    'OpenGauge: logs Engine Speed at 120 (3000 rpm) and selects it in the log tree, which opens its gauge
+    Private Function OpenGauge() As ELRALIXDigitalLogView
+        D2XX_Unit_NET.ECU.Image(&HF38) = 120
+        TickChannels(EngineSpeed, KnockCount)
+        StartLog()
+        OnUi(Sub() Main.ESLTVLog.SelectedNode = FindNode(Main.ESLTVLog.Nodes, EngineSpeed))
+        Return OnUi(Function() Main.MdiChildren.OfType(Of ELRALIXDigitalLogView)().Single(Function(View) View.iUserObj.Name = EngineSpeed))
+    End Function
+
     Private Function OpenGrid(ByVal Name As String) As ELRALIXDataGridView
         StartOnline()
         OnUi(Sub()
@@ -95,15 +104,26 @@ Public Class OnlineLoggingTests
 
     <Fact>
     Public Sub ChannelGaugeFollowsTheEcuValue()
-        D2XX_Unit_NET.ECU.Image(&HF38) = 120
-        TickChannels(EngineSpeed, KnockCount)
-        StartLog()
+        Dim Gauge As ELRALIXDigitalLogView = OpenGauge()
         Try
-            OnUi(Sub() Main.ESLTVLog.SelectedNode = FindNode(Main.ESLTVLog.Nodes, EngineSpeed))
-            Dim Gauge As ELRALIXDigitalLogView = OnUi(Function() Main.MdiChildren.OfType(Of ELRALIXDigitalLogView)().Single(Function(View) View.iUserObj.Name = EngineSpeed))
             Assert.True(WaitFor(Function() Gauge.Label1.Text = "3000"))
             D2XX_Unit_NET.ECU.Image(&HF38) = 140
             Assert.True(WaitFor(Function() Gauge.Label1.Text = "3500"))
+        Finally
+            OnUi(Sub() Main.StopLogToolStripMenuItem.PerformClick())
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GaugeGraphChartsTheLoggedValue()
+        Dim Gauge As ELRALIXDigitalLogView = OpenGauge()
+        Try
+            OnUi(Sub() Gauge.TwoDLog.PerformClick())
+            Dim Chart As ELRALIXLogView = OnUi(Function() Main.MdiChildren.OfType(Of ELRALIXLogView)().Single())
+            Dim Points = Chart.Chart1.Series(0).Points
+            Assert.True(WaitFor(Function() Points.Any(Function(Point) Point.YValue = 120)))
+            D2XX_Unit_NET.ECU.Image(&HF38) = 140
+            Assert.True(WaitFor(Function() Points.Any(Function(Point) Point.YValue = 140)))
         Finally
             OnUi(Sub() Main.StopLogToolStripMenuItem.PerformClick())
         End Try
