@@ -66,6 +66,7 @@ Public Class ByteSelectParameter
         Return iBytedINdex
     End Function
 
+    <System.Serializable()> _
     Public Class ByteSelections
         Public SelectDescription As String
         Public SelectValue As Integer

@@ -280,6 +280,8 @@ Public Class CommandQueue
                     If (HoldingQueue.Peek.DataValue = DataUpdate) Then
                         iWriteSync = HoldingQueue.Peek.WriteSync
                         HoldingQueue.Dequeue()
+                    Else
+                        HoldingQueue.Enqueue(HoldingQueue.Dequeue())
                     End If
                 Else
                     'Kill this record...

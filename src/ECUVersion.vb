@@ -545,13 +545,12 @@ Public Class ECUVersion
 
             ' First check to see if we know what type of ECU we've read from
             ' Only certain values are valid
-            If (SSMVerPtr = 0) Or (SSMVerPtr = 1) Then
-                strEcuType = EcuTypeDef.ECU_VersionReadError
-            End If
             ' Bytes are packed big-endian into one value; with only two bytes the low byte is 0.
             ' Example: &H12, &H34 gives 1179648 + 13312 = 1192960 (&H123400); adding a third byte
-            ' &H05 gives 1192965.
-            If SSMVerPtr = 2 Then
+            ' &H05 gives 1192965. A short read leaves it 0, whatever an earlier read left behind.
+            If (SSMVerPtr = 0) Or (SSMVerPtr = 1) Then
+                strEcuType = EcuTypeDef.ECU_VersionReadError
+            ElseIf SSMVerPtr = 2 Then
                 iSsmVersion = (65536 * SSMVersion(0)) + (256 * SSMVersion(1))
             Else
                 iSsmVersion = (65536 * SSMVersion(0)) + (256 * SSMVersion(1)) + SSMVersion(2)
@@ -623,9 +622,9 @@ Public Class ECUVersion
 
     Public Function GetSSMVersionString() As String
         Dim version As Integer
-        ' bOfflineMode is shared by both offline setters, so once either runs, both version string
-        ' getters return their stored offline strings.
-        If bOfflineMode Then
+        ' bOfflineMode is shared by both offline setters; a completed SSM read still wins, as in
+        ' SetOfflineSsmVersion.
+        If bOfflineMode And SSMVerStatus <> VerStatusType.VST_Complete Then
             Return SsmVerString
         Else
             If SSMVerStatus <> VerStatusType.VST_Complete Then

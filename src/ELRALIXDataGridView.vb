@@ -308,7 +308,7 @@ Public Class ELRALIXDataGridView
                         If TempIndex > GridSizeY Then TempIndex = GridSizeY
 
                         ' Adjust loop termination flags
-                        If TraceDistance = 1 Then
+                        If TraceDistance <= 1 Then
                             If StillGoing Then
                                 FoundIt = True
                             Else
@@ -580,8 +580,7 @@ Public Class ELRALIXDataGridView
                 DataModified(-10 * UseValue, "Add", True)
                 SendBase = False
             End If
-        End If
-        If (e.KeyCode = Keys.PageUp) Then
+        ElseIf (e.KeyCode = Keys.PageUp) Then
             DataModified(1 * UseValue, "Add", True)
             SendBase = False
         ElseIf (e.KeyCode = Keys.PageDown) Then
@@ -1273,6 +1272,8 @@ Public Class ELRALIXDataGridView
                                       e.CellStyle.Font, _
                                       fontColor, _
                                       New Rectangle(e.CellBounds.X + 2, e.CellBounds.Y + 2, e.CellBounds.Width - 4, e.CellBounds.Height - 4), sf)
+                fontColor.Dispose()
+                sf.Dispose()
             Else
                 e.Paint(e.CellBounds, DataGridViewPaintParts.All)
             End If
@@ -1291,12 +1292,14 @@ Public Class ELRALIXDataGridView
 #End Region
 
     ''' <summary>
-    ''' Stops memory notifications and store refreshes from reaching a control whose handle is gone.
+    ''' Stops memory notifications, store refreshes and auto-mark events from reaching a control
+    ''' whose handle is gone.
     ''' </summary>
     Private Sub GridViewClosing(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.HandleDestroyed
 
         ECUHardware.Memory.Deregister(Me)
         RawDataStore.DeleteView(CType(Me, ELRALIXView))
+        SetAutoMarkStatus(False)
 
     End Sub
 

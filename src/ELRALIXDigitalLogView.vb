@@ -58,7 +58,7 @@ Public Class ELRALIXDigitalLogView
         Reset.Text = "Reset Limits"
 
         LimitMenuItem.DropDownItems.AddRange(New ToolStripItem() {LimitStripTextBox})
-        scm.Items.AddRange(New ToolStripItem() {ConvertMenuItem, Reset})
+        scm.Items.AddRange(New ToolStripItem() {ConvertMenuItem, LimitMenuItem, TwoDLog, Reset})
         NameLabel.Text = userobj.Name
 
     End Sub
@@ -224,7 +224,7 @@ Public Class ELRALIXDigitalLogView
         Dim c As Double
         Dim x As Double
         ' The flag is flipped first, so each label is redrawn from its present text into the new
-        ' units. This relies on the labels holding numeric text.
+        ' units. The labels always hold numeric text; the limit box is redrawn only when it does.
         Me.Converted = Not Me.Converted
 
 
@@ -242,11 +242,13 @@ Public Class ELRALIXDigitalLogView
             Me.Label3.Text = Me.ConvertBackToRaw(d)
         End If
 
-        x = CDbl(Me.TextBox1.Text)
-        If Me.Converted = True Then
-            Me.TextBox1.Text = Me.iParam.GetConversionObject.ConvertRawToString(x)
-        Else
-            Me.TextBox1.Text = Me.ConvertBackToRaw(x)
+        If IsNumeric(Me.TextBox1.Text) Then
+            x = CDbl(Me.TextBox1.Text)
+            If Me.Converted = True Then
+                Me.TextBox1.Text = Me.iParam.GetConversionObject.ConvertRawToString(x)
+            Else
+                Me.TextBox1.Text = Me.ConvertBackToRaw(x)
+            End If
         End If
 
 

@@ -42,8 +42,8 @@ Public Class ELRALIXLogView
 
         Dim flag As Boolean = False
         For i = 0 To Chart1.Series.Count - 1
-            ' Legend text is compared with the marker attached, matching the form written below.
-            If String.Equals(Chart1.Series(i).LegendText, iparam.Description + "\n") Then
+            ' Legend text is compared up to the marker, since the latest value follows it.
+            If Chart1.Series(i).LegendText.StartsWith(iparam.Description + "\n") Then
                 flag = True
             End If
         Next
@@ -128,9 +128,10 @@ Public Class ELRALIXLogView
                 Dim Milli As Double = System.DateTime.Now.Millisecond
                 Dim secs As Double = System.DateTime.Now.Second - startsecs
                 Dim mins As Double = System.DateTime.Now.Minute - startmins
-                Dim hours As Double = System.DateTime.Now.Hour - starthours
+                Dim hours As Double = (System.DateTime.Now.Hour - starthours + 24) Mod 24
                 ' Seconds since the first update, from clock fields. Start 10:59:58 and now
-                ' 11:00:03.250 give 3600 - 3540 - 55 + 0.25 = 5.25.
+                ' 11:00:03.250 give 3600 - 3540 - 55 + 0.25 = 5.25; past midnight the hours go on
+                ' from 24.
                 Dim XValue As Double = hours * 3600 + mins * 60 + secs + Milli / 1000
                 CurTime = XValue
                 ' Addr and Chart1.Series must stay in the same order, since an address's index in

@@ -162,9 +162,8 @@ Public Class ELRALIXProtocol97Plus
         Dim LowByte As Byte
         Dim HighByte As Byte
 
-        ' The limit is 4097 inclusive, so 4096 and 4097 are written here with 170 and never reach
-        ' the low byte map branch, even though reads treat 4096 as map.
-        If ReadCommand.Address >= 0 And ReadCommand.Address <= 4097 Then
+        ' Below 4096 (0x1000), as for reads; the low byte map starts at 4096.
+        If ReadCommand.Address >= 0 And ReadCommand.Address < 4096 Then
             ' Address is in RAM / IOBase area so different transmission mode is needed
             If CommsTransList.GetNextState <> 2 Then
                 NewTrans = New SerialTransaction

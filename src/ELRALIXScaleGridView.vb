@@ -31,7 +31,7 @@ Public Class ELRALIXScaleGridView
             Me.Rows.Add()
         Next
 
-        Me.Name = Param.LogParameter.Description
+        If Param.LogParameter IsNot Nothing Then Me.Name = Param.LogParameter.Description
 
         'Create a new DataGridViewCellStyle to change the format.
         Dim Style1 As New DataGridViewCellStyle()
@@ -205,7 +205,8 @@ Public Class ELRALIXScaleGridView
             RevisedFontSize = 2 'enforce a sane minimum of 2 for font
         End If
         ' The font is always Bold, whatever the style of the original font.
-        WorkingFont = New Font(WorkingFont.FontFamily, _
+        WorkingFont.Dispose()
+        WorkingFont = New Font(OriginalFont.FontFamily, _
             RevisedFontSize, _
             FontStyle.Bold, _
             GraphicsUnit.Pixel)

@@ -348,13 +348,13 @@ Public Class Form1
     ''' </summary>
     Private Function GetRealChild() As Object
 
-        Dim foo As Control = ActiveControl.GetChildAtPoint(Cursor.Position)
+        Dim foo As Control = ActiveControl.GetChildAtPoint(ActiveControl.PointToClient(Cursor.Position))
         Dim bar As Control = Nothing
         If Not foo Is Nothing Then
 
             'check to see if the child found is a TableLayoutPanel
             If foo.GetType().ToString = "System.Windows.Forms.TableLayoutPanel" Then
-                bar = foo.GetChildAtPoint(Cursor.Position)
+                bar = foo.GetChildAtPoint(foo.PointToClient(Cursor.Position))
             End If
         End If
         Return bar
@@ -472,7 +472,7 @@ Public Class Form1
     End Sub
 
     Private Sub OpenFileDialog2_FileOk(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OpenFileDialog2.FileOk
-        Dim XMLReader As StreamReader
+        Dim XMLReader As StreamReader = Nothing
         Dim XMLFile As TabViewDataColln = New TabViewDataColln
         Dim strFileName As String
 
@@ -487,13 +487,15 @@ Public Class Form1
             readerSettings.DtdProcessing = DtdProcessing.Prohibit
             readerSettings.XmlResolver = Nothing
 
-            ' Any failure to open or deserialise the file leaves without a message and with
-            ' TabData unchanged.
+            ' Any failure to open or deserialise the file closes it, says so and leaves TabData
+            ' unchanged.
             Try
 
                 XMLReader = New StreamReader(strFileName)
                 XMLFile = CType(serializer.Deserialize(System.Xml.XmlReader.Create(XMLReader, readerSettings)), TabViewDataColln)
             Catch
+                If XMLReader IsNot Nothing Then XMLReader.Close()
+                MsgBox("Cannot Load User View Data File", , "ELRALIX Live Mapping Utility")
                 Exit Sub
             End Try
 

@@ -223,9 +223,9 @@ Imports System.ComponentModel
                 l.Anchor = AnchorStyles.Left Or AnchorStyles.Right
                 Tablelayoutpanels.Controls.Add(l, 0, IndOfDGV)
                 Tablelayoutpanels.Controls.Add(ELRALIXDataGridViews(IndOfDGV), 1, IndOfDGV)
-                ' Each row gets 100 / NumOfDGV percent, for example 33.3 with four grids; only the
+                ' Each row gets an equal share, for example 25 percent with four grids; only the
                 ' ratio between rows matters.
-                Me.Tablelayoutpanels.RowStyles.Add(New RowStyle(SizeType.Percent, CSng((100 / NumOfDGV))))
+                Me.Tablelayoutpanels.RowStyles.Add(New RowStyle(SizeType.Percent, CSng((100 / (NumOfDGV + 1)))))
             Next
             InitializeComponent()
 

@@ -91,8 +91,8 @@ Public Class LoadObject
         Dim ValidFile As Boolean = False
 
         Try
-            ' The reader stays open for ReadThroughFile, which closes it only when the file proved
-            ' valid.
+            ' The reader stays open for ReadThroughFile, which closes it once the file is read; an
+            ' invalid header closes it here.
             iStream = New IO.StreamReader(iFilename)
             ValidFile = True
         Catch ex As Exception
@@ -118,6 +118,7 @@ Public Class LoadObject
                 ValidFile = False
             End Try
             If Not ValidFile Then
+                iStream.Close()
                 MsgBox("Not an ELRALIX Parameter File", vbOKOnly, "ELRALIX Live Mapping Utility")
             End If
         End If
@@ -167,6 +168,7 @@ Public Class LoadObject
                     inpline = iStream.ReadLine
                 End While
             End If
+            iStream.Close()
         End If
 
         If Valid Then
@@ -175,7 +177,6 @@ Public Class LoadObject
             Dim LastObject As LoadingUserObject = iUserObjectLoadList.Last
             Dim LastParam As LoadingUserParameter = LastObject.Params.Last
             LastParam.Data = iMat
-            iStream.Close()
             CheckValidity()
         End If
     End Sub

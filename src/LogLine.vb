@@ -41,7 +41,7 @@ Public Class LogLine
             ' Stamp is written in seconds: 12345 becomes 12.345.
             Dim TimeSec As Double = LineTimeStamp / 1000
 
-            Dim Timestring As String = TimeSec.ToString
+            Dim Timestring As String = TimeSec.ToString(Globalization.CultureInfo.InvariantCulture)
 
             .Write(Timestring)
 

@@ -183,7 +183,9 @@ Public Class MemoryMap
             Dim [Continue] As Boolean
             CheckBkgdlRequest = 0
             [Continue] = True
-            ' Once the done flag is set, scanning is skipped until AddBkgdlRequest clears it.
+            ' Once the done flag is set, scanning is skipped until AddBkgdlRequest clears it. The
+            ' scan holds the block lock, so a request added meanwhile is not marked done.
+            Me.BlockLock.EnterWriteLock()
             If Not Me.MemoryBkgdlDone Then
                 For idx = 0 To Me.BlockLength - 1
                     If [Continue] Then
@@ -202,6 +204,7 @@ Public Class MemoryMap
                 Next
                 If CheckBkgdlRequest = 0 Then Me.MemoryBkgdlDone = True
             End If
+            Me.BlockLock.ExitWriteLock()
         End Function
         Public Function IsBkgdlDone() As Boolean
             Return Me.MemoryBkgdlDone

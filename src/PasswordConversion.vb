@@ -74,13 +74,13 @@ Public Class PasswordConversion
             PasswordCode = GetCharacterCode(UserPassword.Chars(PasswordCount Mod (UserPassword.Length)), PasswordCount)
             PasswordCount = PasswordCount + 1
             PasswordCode = PasswordCode << BitMask
-            ByteStream(Position) = ByteStream(Position) Or (PasswordCode Mod 255)
+            ByteStream(Position) = ByteStream(Position) Or (PasswordCode And 255)
             BitMask = BitMask + 5
             ' A code that crosses a byte boundary spills its upper bits into the next byte, unless
             ' the current byte is the last one.
             If BitMask >= 8 AndAlso Position < (ByteLength - 1) Then
                 PasswordCode = PasswordCode >> 8
-                ByteStream(Position + 1) = ByteStream(Position + 1) Or (PasswordCode Mod 255)
+                ByteStream(Position + 1) = ByteStream(Position + 1) Or (PasswordCode And 255)
             End If
             If BitMask > 7 Then
                 Position += 1

@@ -20,10 +20,13 @@ Public Class RotatedLabel
         pe.Graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
         Dim stringSize As SizeF = pe.Graphics.MeasureString(Text, Font)
         ' Width and height of the measured text swap roles after the turn, so each is centred
-        ' against the other axis.
-        pe.Graphics.TranslateTransform(w / 2 - stringSize.Height / 2, h / 2 - stringSize.Width / 2)
+        ' against the other axis. The text starts at the bottom of its centred span.
+        pe.Graphics.TranslateTransform(w / 2 - stringSize.Height / 2, h / 2 + stringSize.Width / 2)
         ' A 270 degree turn makes the text read bottom to top.
         pe.Graphics.RotateTransform(270)
         pe.Graphics.DrawString(Text, Font, fontBrush, 0, 0)
+        gp.Dispose()
+        brush.Dispose()
+        fontBrush.Dispose()
     End Sub
 End Class

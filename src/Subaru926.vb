@@ -818,6 +818,7 @@ Public Class Subaru926
         Colls.Add(Knock)
         Colls.Add(Sensors)
         Colls.Add(Limits)
+        Colls.Add(Actuators)
         Colls.Add(MaflessOnly)
         Colls.Add(IdleMaps)
         Colls.Add(CEL)

@@ -685,7 +685,7 @@ Public Class Subaru978
         Dim KnockCount2 As New Parameter("0f25", "Knock Count 2", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
         Dim KnockCount3 As New Parameter("0f26", "Knock Count 3", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
         Dim KnockCount4 As New Parameter("0f27", "Knock Count 4", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
-        Dim LateSparkAngle As New Parameter("0B3C", "Late Spark Angle", Parameter.ECUDataType.ECUSingle, New Single() {0, -65, 0}, 1, 1, "F1", Nothing)
+        Dim LateSparkAngle As New Parameter("0B3C", "Late Spark Angle", Parameter.ECUDataType.ECUSingle, New Single() {1, -65, 0}, 1, 1, "F1", Nothing)
         Dim LCLateSparkFiring As New Parameter("0b3e", "LC Late Spark Percent Firing", Parameter.ECUDataType.ECUSingle, New Single() {0.390625F, 0, 0}, 1, 1, "F1", Nothing)
         Dim LCRotFuelCut As New Parameter("0B42", "LC Rotating Fuel Cut Percent", Parameter.ECUDataType.ECUSingle, New Single() {0.390625F, 0, 0}, 1, 1, "F1", Nothing)
         Dim LCFuelEnrich As New Parameter("0B45 ", "LC Fuel Enrich   ", Parameter.ECUDataType.ECUSingle, New Single() {0.0078125F, 0, 0}, 1, 1, "F2", Nothing)
@@ -696,7 +696,7 @@ Public Class Subaru978
         Dim ExIOFlagsInv As New Parameter("0B4B", "EXIO_USER_DI_FLAGS_NINV", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
         Dim ExIOFlags As New Parameter("0B4C", "EXIO_DI_FLAGS", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
         Dim TCTimerCountParam As New Parameter("0B4D", "ELC_TC_TIMER_COUNT", Parameter.ECUDataType.ECUSingle, New Single() {0.01F, 0, 0}, 1, 1, "F2", Nothing)
-        Dim LCCentreRPM As New Parameter("0B4f", "ELC_LC_LAUNCH_CENTRE_RPM", Parameter.ECUDataType.ECUDouble, New Single() {3.125F, 0, 0}, 1, 1, "F2", Nothing)
+        Dim LCCentreRPM As New Parameter("0B4e", "ELC_LC_LAUNCH_CENTRE_RPM", Parameter.ECUDataType.ECUDouble, New Single() {3.125F, 0, 0}, 1, 1, "F2", Nothing)
         Dim FFSCentreRPM As New Parameter("0B50", "ELC_FFS_LAUNCH_CENTRE_RPM", Parameter.ECUDataType.ECUDouble, New Single() {3.125F, 0, 0}, 1, 1, "F2", Nothing)
         Dim LCDemandBoostTarget As New Parameter("0B54", "ELC_LC_DEMAND_BOOST_TARGET", Parameter.ECUDataType.ECUSingle, boostConversion, 1, 1, Nothing)
 
@@ -738,7 +738,7 @@ Public Class Subaru978
         ' TCRPM is indexed against TCTimerCountParam and FFSRPM against EngSpeed50. Both share the
         ' {31.25, 2500, 0} scale.
         Dim TCRPMParam As New Parameter("1530", "TC RPM", Parameter.ECUDataType.ECUSingle, New Single() {31.25F, 2500, 0}, 8, 1, "F0", TCTimerCountParam)
-        Dim TCFuelEnrichParam As New Parameter("2750", "TC Fuel Enrich", Parameter.ECUDataType.ECUSingle, New Single() {0.0078125F, 0, 0}, 8, 1, "F0", LCRPMLookup)
+        Dim TCFuelEnrichParam As New Parameter("2750", "TC Fuel Enrich", Parameter.ECUDataType.ECUSingle, New Single() {0.0078125F, 0, 0}, 8, 1, "F2", LCRPMLookup)
         Dim TCFuelCutParam As New Parameter("2758", "TC Fuel Cut Percent (LC RPM)", Parameter.ECUDataType.ECUSingle, New Single() {0.39215687F, 0, 0}, 8, 1, "F1", LCRPMLookup)
         Dim TCLateSparkParam As New Parameter("2760", "TC Late SparkPercent (LC RPM)", Parameter.ECUDataType.ECUSingle, New Single() {0.39215687F, 0, 0}, 8, 1, "F1", LCRPMLookup)
         Dim FFSRPMParam As New Parameter("2768", "FFS RPM", Parameter.ECUDataType.ECUSingle, New Single() {31.25F, 2500, 0}, 8, 1, "F0", EngSpeed50)

@@ -77,7 +77,8 @@ Public Class UndoRedoElement
         Dim UndoRedoItem As UndoRedoSingle
 
         If bElementComplete = True And bCantUndoItem = False Then
-            For Each UndoRedoItem In UndoRedoCommands
+            ' Last change first, so a cell changed twice ends at its value before the command.
+            For Each UndoRedoItem In Enumerable.Reverse(UndoRedoCommands)
                 CmdDataStore.SetData(UndoRedoItem.XPosition, UndoRedoItem.YPosition, UndoRedoItem.UndoValue)
             Next
             ' Views are refreshed once, after every cell has been written, rather than once per

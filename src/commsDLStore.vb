@@ -197,7 +197,8 @@ Public Class DLStoreReplay
     End Sub
 
     ''' <summary>
-    ''' Holds the write lock for the whole export, so SubmitLogLine waits until the file is written.
+    ''' Holds the write lock for the whole export, so SubmitLogLine waits until the file is written;
+    ''' the lock and the file are released even when the writing fails.
     ''' Each data row is converted with the LogConversions built by the most recent header row.
     ''' </summary>
     Public Sub WriteLogToFile(ByVal InputFilename As String)
@@ -209,46 +210,49 @@ Public Class DLStoreReplay
 
 
         DLDataLock.EnterWriteLock()
-        'Write a header row to the file - designed to be compatible with Logworks
-        If DLData.Count > 0 Then
-            BufferLine = DLData.ElementAt(0)
-            WriteAddressLine(LogFileStream, BufferLine)
-        End If
-        For LineIndex = 0 To DLData.Count - 1
-            If LineIndex <> 0 Then
-                'Check if address list is different to previous line
-                OldAddresses = False
-                If DLData.ElementAt(LineIndex).GetLineLength() <> DLData.ElementAt(LineIndex - 1).GetLineLength() Then
-                    OldAddresses = True
-                Else
-                    For EntryIndex = 0 To DLData.ElementAt(LineIndex).GetLineLength() - 1
-                        ' Any difference in entry count or address order starts a new header row,
-                        ' which also rebuilds LogConversions for the rows after it.
-                        If DLData.ElementAt(LineIndex).GetLogEntryIndex(EntryIndex).EntryAddress <> DLData.ElementAt(LineIndex - 1).GetLogEntryIndex(EntryIndex).EntryAddress Then
-                            OldAddresses = True
-                        End If
-                    Next
-                End If
-                If OldAddresses Then
-                    'Create a new address line?
-                    'Confirmed, this is valid CSV from an existing file type
-                    BufferLine = DLData.ElementAt(LineIndex)
-                    WriteAddressLine(LogFileStream, BufferLine)
-                End If
+        Try
+            'Write a header row to the file - designed to be compatible with Logworks
+            If DLData.Count > 0 Then
+                BufferLine = DLData.ElementAt(0)
+                WriteAddressLine(LogFileStream, BufferLine)
             End If
-            LogFileStream.Write(DLData.ElementAt(LineIndex).GetLineTimeStamp.ToString)
-            For EntryIndex = 0 To DLData.ElementAt(LineIndex).GetLineLength() - 1
-                LogFileStream.Write(", ")
-                If DLData.ElementAt(LineIndex).GetLogEntryIndex(EntryIndex).EntryValid Then
-                    LogFileStream.Write(LogConversions(EntryIndex).ConvertRawToString(DLData.ElementAt(LineIndex).GetLogEntryIndex(EntryIndex).EntryData))
-                Else
-                    LogFileStream.Write("na")
+            For LineIndex = 0 To DLData.Count - 1
+                If LineIndex <> 0 Then
+                    'Check if address list is different to previous line
+                    OldAddresses = False
+                    If DLData.ElementAt(LineIndex).GetLineLength() <> DLData.ElementAt(LineIndex - 1).GetLineLength() Then
+                        OldAddresses = True
+                    Else
+                        For EntryIndex = 0 To DLData.ElementAt(LineIndex).GetLineLength() - 1
+                            ' Any difference in entry count or address order starts a new header row,
+                            ' which also rebuilds LogConversions for the rows after it.
+                            If DLData.ElementAt(LineIndex).GetLogEntryIndex(EntryIndex).EntryAddress <> DLData.ElementAt(LineIndex - 1).GetLogEntryIndex(EntryIndex).EntryAddress Then
+                                OldAddresses = True
+                            End If
+                        Next
+                    End If
+                    If OldAddresses Then
+                        'Create a new address line?
+                        'Confirmed, this is valid CSV from an existing file type
+                        BufferLine = DLData.ElementAt(LineIndex)
+                        WriteAddressLine(LogFileStream, BufferLine)
+                    End If
                 End If
+                LogFileStream.Write(DLData.ElementAt(LineIndex).GetLineTimeStamp.ToString)
+                For EntryIndex = 0 To DLData.ElementAt(LineIndex).GetLineLength() - 1
+                    LogFileStream.Write(", ")
+                    If DLData.ElementAt(LineIndex).GetLogEntryIndex(EntryIndex).EntryValid Then
+                        LogFileStream.Write(LogConversions(EntryIndex).ConvertRawToString(DLData.ElementAt(LineIndex).GetLogEntryIndex(EntryIndex).EntryData))
+                    Else
+                        LogFileStream.Write("na")
+                    End If
+                Next
+                LogFileStream.WriteLine()
             Next
-            LogFileStream.WriteLine()
-        Next
-        DLDataLock.ExitWriteLock()
-        LogFileStream.Close()
+        Finally
+            DLDataLock.ExitWriteLock()
+            LogFileStream.Close()
+        End Try
     End Sub
 
     Public Sub UISetLogParameterMap(ByRef RefParameterMap As TreeObject)

@@ -55,6 +55,22 @@ Public Module App
     End Sub
 
     ''' <summary>
+    ''' File > Load with the file chosen: returns the UserObjectSelect dialog it shows.
+    ''' </summary>
+    Public Function LoadFile(ByVal FileName As String) As UserObjectSelect
+        Main.BeginInvoke(New Action(Sub()
+                                        Main.OpenFileDialog1.FileName = FileName
+                                        Raise(Main.OpenFileDialog1, "OnFileOk", New ComponentModel.CancelEventArgs())
+                                    End Sub))
+        Dim Dialog As UserObjectSelect = Nothing
+        Assert.True(WaitFor(Function()
+                                Dialog = Application.OpenForms.OfType(Of UserObjectSelect)().FirstOrDefault()
+                                Return Dialog IsNot Nothing
+                            End Function))
+        Return Dialog
+    End Function
+
+    ''' <summary>
     ''' Raises a component's event through its protected On... method, as the component itself does.
     ''' </summary>
     Public Sub Raise(ByVal Target As Object, ByVal OnEvent As String, ByVal Args As EventArgs)

@@ -45,6 +45,83 @@ Public Class OfflineMappingTests
     End Sub
 
     <Fact>
+    Public Sub InterpolateAndCtrlPageUpUndoInOneStep()
+        Dim Map As Parameter = ParameterSpace.Definition.GetParameter("Fuelling (AFR)")
+        Open("Fuel Map")
+        Dim View As ELRALIXDataGridView = Grid(Map)
+        ' Rows and columns 8 to 10: corners at 10.0 (188) and the left edge's middle at 12.0, which
+        ' Interpolate sets twice, to the corners' 188.
+        For Each Corner As Integer() In {New Integer() {8, 8}, New Integer() {8, 10}, New Integer() {10, 8}, New Integer() {10, 10}}
+            EditCell(View, Corner(0), Corner(1), "10.0")
+        Next
+        EditCell(View, 9, 8, "12.0")
+        Dim Edge As Integer = OnUi(Function() Map.ParamdataStore.GetData(8, 9))
+        OnUi(Sub()
+                 View.ClearSelection()
+                 For Cell As Integer = 0 To 8
+                     View.Rows(8 + Cell \ 3).Cells(8 + Cell Mod 3).Selected = True
+                 Next
+                 View.ContextMenuStrip.Items.OfType(Of ToolStripMenuItem)().Single(Function(Item) Item.Text = "Interpolate").PerformClick()
+             End Sub)
+        Assert.Equal(188, OnUi(Function() Map.ParamdataStore.GetData(8, 9)))
+        OnUi(Sub() Main.UndoToolStripMenuItem.PerformClick())
+        Assert.Equal(Edge, OnUi(Function() Map.ParamdataStore.GetData(8, 9)))
+
+        ' Ctrl+PageUp adds ten raw steps as one undo step. Control.ModifierKeys reads Mono's key
+        ' state table, where the Ctrl key is held down here.
+        EditCell(View, 12, 12, "10.0")
+        Dim KeyStates As Byte() = OnUi(Function()
+                                           Dim Keyboard As Object = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+                                           Return Keyboard.GetType().GetField("key_state_table", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Keyboard)
+                                       End Function)
+        OnUi(Sub()
+                 View.ClearSelection()
+                 KeyStates(Keys.ControlKey) = &H80
+                 Raise(View, "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.PageUp))
+                 KeyStates(Keys.ControlKey) = 0
+             End Sub)
+        Assert.Equal(198, OnUi(Function() Map.ParamdataStore.GetData(12, 12)))
+        OnUi(Sub() Main.UndoToolStripMenuItem.PerformClick())
+        Assert.Equal(188, OnUi(Function() Map.ParamdataStore.GetData(12, 12)))
+    End Sub
+
+    <Fact>
+    Public Sub PasteButtonFillsTheGridUnderTheCursor()
+        Dim Map As Parameter = ParameterSpace.Definition.GetParameter("Fuelling (AFR)")
+        Open("Fuel Map")
+        Dim View As ELRALIXDataGridView = Grid(Map)
+        OnUi(Sub()
+                 View.FindForm().Bounds = New Drawing.Rectangle(0, 0, 400, 300)
+                 View.Focus()
+                 View.ClearSelection()
+                 View.Rows(14).Cells(1).Selected = True
+                 Cursor.Position = View.PointToScreen(New Drawing.Point(10, View.Height - 10))
+                 Clipboard.SetText("10.0")
+                 Main.PasteToolStripButton.PerformClick()
+             End Sub)
+        Assert.Equal(188, OnUi(Function() Map.ParamdataStore.GetData(1, 14)))
+    End Sub
+
+    <Fact>
+    Public Sub VerticalAxisLabelIsDrawnCentred()
+        Dim Table As UserObject = Open("MAF Calibration")
+        Dim Inked As List(Of Integer) = Nothing
+        Dim Height As Integer = OnUi(Function()
+                                         Dim Label As RotatedLabel = CType(Table.GetGrid(), GridViewObject).Tablelayoutpanels.Controls.OfType(Of RotatedLabel)().Single()
+                                         Dim Picture As New Drawing.Bitmap(Label.Width, Label.Height)
+                                         Using Graphics As Drawing.Graphics = Drawing.Graphics.FromImage(Picture)
+                                             Graphics.Clear(Drawing.Color.White)
+                                             Raise(Label, "OnPaint", New PaintEventArgs(Graphics, Label.ClientRectangle))
+                                         End Using
+                                         Inked = Enumerable.Range(0, Picture.Height).Where(Function(Y) Enumerable.Range(0, Picture.Width).Any(Function(X) Picture.GetPixel(X, Y).GetBrightness() < 0.5)).ToList()
+                                         Return Label.Height
+                                     End Function)
+        Assert.NotEmpty(Inked)
+        ' Centred: the text's middle is nearer the label's middle than a quarter of the text's length.
+        Assert.InRange((Inked.First() + Inked.Last()) / 2 - Height / 2, (Inked.First() - Inked.Last()) / 4, (Inked.Last() - Inked.First()) / 4)
+    End Sub
+
+    <Fact>
     Public Sub GraphButtonOpensTheChart()
         Dim Map As UserObject = Open("Boost Limit")
         OnUi(Sub() CType(Map.GetGrid(), GridViewObject).Graph.PerformClick())
@@ -90,22 +167,6 @@ Public Class OfflineMappingTests
     Private Function Values(ByVal Description As String) As Integer()
         Dim Store As ParamDataStore = CType(ParameterSpace.Definition.GetParameter(Description), Parameter).ParamdataStore
         Return OnUi(Function() Enumerable.Range(0, Store.iParam.SizeX * Store.iParam.SizeY).Select(Function(Cell) Store.GetData(Cell Mod Store.iParam.SizeX, Cell \ Store.iParam.SizeX)).ToArray())
-    End Function
-
-    ''' <summary>
-    ''' File > Load with the file chosen: returns the UserObjectSelect dialog it shows.
-    ''' </summary>
-    Private Function LoadFile(ByVal FileName As String) As UserObjectSelect
-        Main.BeginInvoke(New Action(Sub()
-                                        Main.OpenFileDialog1.FileName = FileName
-                                        Raise(Main.OpenFileDialog1, "OnFileOk", New ComponentModel.CancelEventArgs())
-                                    End Sub))
-        Dim Dialog As UserObjectSelect = Nothing
-        Assert.True(WaitFor(Function()
-                                Dialog = Application.OpenForms.OfType(Of UserObjectSelect)().FirstOrDefault()
-                                Return Dialog IsNot Nothing
-                            End Function))
-        Return Dialog
     End Function
 
     <Fact>

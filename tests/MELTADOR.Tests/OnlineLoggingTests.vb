@@ -4,43 +4,6 @@ Public Class OnlineLoggingTests
     Private Const EngineSpeed As String = "Engine Speed (25 rpm)"
     Private Const KnockCount As String = "Cyclical Knock Count"
 
-    Private Function FindNode(ByVal Nodes As TreeNodeCollection, ByVal Text As String) As TreeNode
-        For Each Node As TreeNode In Nodes
-            If Node.Text = Text Then Return Node
-            Dim Found As TreeNode = FindNode(Node.Nodes, Text)
-            If Found IsNot Nothing Then Return Found
-        Next
-        Return Nothing
-    End Function
-
-    'TickChannels: ticks each channel's box in the log tree with the mouse, then waits for the table to sync
-    Private Sub TickChannels(ParamArray Channels As String())
-        StartOnline()
-        Dim Tree As ELRALIXLogTreeView = Main.ESLTVLog
-        Assert.True(WaitFor(Function() Tree.RawDataStore.IsDataLoaded(), 20000))
-        For Each Channel As String In Channels
-            OnUi(Sub()
-                     Dim Node As TreeNode = FindNode(Tree.Nodes, Channel)
-                     If Node.Checked Then Exit Sub
-                     Node.EnsureVisible()
-                     Dim Box As New MouseEventArgs(MouseButtons.Left, 1, Node.Bounds.Left - 8, Node.Bounds.Top + Node.Bounds.Height \ 2, 0)
-                     Raise(Tree, "OnMouseDown", Box)
-                     Raise(Tree, "OnMouseUp", Box)
-                 End Sub)
-        Next
-        Assert.True(WaitFor(Function() Tree.RawDataStore.IsDataSynced(0, 0) And Tree.RawDataStore.IsDataSynced(1, 0) And Tree.RawDataStore.IsDataSynced(2, 0)))
-    End Sub
-
-    'StartLog: Logging > Start Log once the tree allows table logging, then waits for the first line
-    Private Sub StartLog()
-        Assert.True(WaitFor(Function()
-                                Main.StartLogToolStripMenuItem.PerformClick()
-                                Return ECUHardware.DataLog.LogStore.IsLogRunning()
-                            End Function))
-        ' The status counts the seconds once the first line is stored.
-        Assert.True(WaitFor(Function() Main.ToolStripStatusLabel3.Text.StartsWith("Logging: ") And Main.ToolStripStatusLabel3.Text <> "Logging: Table"))
-    End Sub
-
     'OpenGauge: logs Engine Speed at 120 (3000 rpm) and selects it in the log tree, which opens its gauge
     Private Function OpenGauge() As ELRALIXDigitalLogView
         D2XX_Unit_NET.ECU.Image(&HF38) = 120
@@ -48,6 +11,10 @@ Public Class OnlineLoggingTests
         StartLog()
         OnUi(Sub() Main.ESLTVLog.SelectedNode = FindNode(Main.ESLTVLog.Nodes, EngineSpeed))
         Return OnUi(Function() Main.MdiChildren.OfType(Of ELRALIXDigitalLogView)().Single(Function(View) View.iUserObj.Name = EngineSpeed))
+    End Function
+
+    Private Function MenuItem(ByVal View As Control, ByVal Text As String) As ToolStripItem
+        Return View.ContextMenuStrip.Items.Cast(Of ToolStripItem)().Single(Function(Item) Item.Text = Text)
     End Function
 
     Private Function OpenGrid(ByVal Name As String) As ELRALIXDataGridView
@@ -109,6 +76,14 @@ Public Class OnlineLoggingTests
             Assert.True(WaitFor(Function() Gauge.Label1.Text = "3000"))
             D2XX_Unit_NET.ECU.Image(&HF38) = 140
             Assert.True(WaitFor(Function() Gauge.Label1.Text = "3500"))
+            ' Convert with the limit box emptied shows the maximum raw, then converted again.
+            OnUi(Sub()
+                     Gauge.TextBox1.Text = ""
+                     MenuItem(Gauge, "Convert").PerformClick()
+                 End Sub)
+            Assert.Equal("140", OnUi(Function() Gauge.Label3.Text))
+            OnUi(Sub() MenuItem(Gauge, "Convert").PerformClick())
+            Assert.Equal("3500", OnUi(Function() Gauge.Label3.Text))
         Finally
             OnUi(Sub() Main.StopLogToolStripMenuItem.PerformClick())
         End Try
@@ -118,12 +93,16 @@ Public Class OnlineLoggingTests
     Public Sub GaugeGraphChartsTheLoggedValue()
         Dim Gauge As ELRALIXDigitalLogView = OpenGauge()
         Try
-            OnUi(Sub() Gauge.TwoDLog.PerformClick())
+            Assert.Equal(New String() {"Convert", "Set Limit", "Graph", "Reset Limits"}, OnUi(Function() Gauge.ContextMenuStrip.Items.Cast(Of ToolStripItem)().Select(Function(Item) Item.Text).ToArray()))
+            OnUi(Sub() MenuItem(Gauge, "Graph").PerformClick())
             Dim Chart As ELRALIXLogView = OnUi(Function() Main.MdiChildren.OfType(Of ELRALIXLogView)().Single())
             Dim Points = Chart.Chart1.Series(0).Points
             Assert.True(WaitFor(Function() Points.Any(Function(Point) Point.YValue = 120)))
             D2XX_Unit_NET.ECU.Image(&HF38) = 140
             Assert.True(WaitFor(Function() Points.Any(Function(Point) Point.YValue = 140)))
+            ' Graph again, once the legend shows the latest value, adds no second series.
+            OnUi(Sub() MenuItem(Gauge, "Graph").PerformClick())
+            Assert.Equal(1, OnUi(Function() Chart.Chart1.Series.Count))
         Finally
             OnUi(Sub() Main.StopLogToolStripMenuItem.PerformClick())
         End Try

@@ -2,7 +2,8 @@
 ' check (which stays in force): the stand-in ECU is an ELRALIX 97/98 Impreza holding Image, ECUVersion
 ' gets the definition and the map byte the protocol reads, the memory map is built as CreateMemoryMap
 ' builds it, and ELRALIXProtocol97Plus runs on the stand-in cable on a communications thread the way
-' CommsUI's routine runs a protocol, telling Form1 that the memory is initialised.
+' CommsUI's routine runs a protocol, telling Form1 that the memory is initialised. Then the steps the
+' online tests share on the log tree.
 Public Module OnlineSession
     Private Started As Boolean = False
 
@@ -54,4 +55,40 @@ Public Module OnlineSession
         Assert.True(WaitFor(Function() ParameterSpace.Definition.IsCollectionLoaded AndAlso Main.ESLTVLog.Nodes.Count > 0))
     End Sub
 
+    Public Function FindNode(ByVal Nodes As TreeNodeCollection, ByVal Text As String) As TreeNode
+        For Each Node As TreeNode In Nodes
+            If Node.Text = Text Then Return Node
+            Dim Found As TreeNode = FindNode(Node.Nodes, Text)
+            If Found IsNot Nothing Then Return Found
+        Next
+        Return Nothing
+    End Function
+
+    'TickChannels: ticks each channel's box in the log tree with the mouse, then waits for the table to sync
+    Public Sub TickChannels(ParamArray Channels As String())
+        StartOnline()
+        Dim Tree As ELRALIXLogTreeView = Main.ESLTVLog
+        Assert.True(WaitFor(Function() Tree.RawDataStore.IsDataLoaded(), 20000))
+        For Each Channel As String In Channels
+            OnUi(Sub()
+                     Dim Node As TreeNode = FindNode(Tree.Nodes, Channel)
+                     If Node.Checked Then Exit Sub
+                     Node.EnsureVisible()
+                     Dim Box As New MouseEventArgs(MouseButtons.Left, 1, Node.Bounds.Left - 8, Node.Bounds.Top + Node.Bounds.Height \ 2, 0)
+                     Raise(Tree, "OnMouseDown", Box)
+                     Raise(Tree, "OnMouseUp", Box)
+                 End Sub)
+        Next
+        Assert.True(WaitFor(Function() Tree.RawDataStore.IsDataSynced(0, 0) And Tree.RawDataStore.IsDataSynced(1, 0) And Tree.RawDataStore.IsDataSynced(2, 0)))
+    End Sub
+
+    'StartLog: Logging > Start Log once the tree allows table logging, then waits for the first line
+    Public Sub StartLog()
+        Assert.True(WaitFor(Function()
+                                Main.StartLogToolStripMenuItem.PerformClick()
+                                Return ECUHardware.DataLog.LogStore.IsLogRunning()
+                            End Function))
+        ' The status counts the seconds once the first line is stored.
+        Assert.True(WaitFor(Function() Main.ToolStripStatusLabel3.Text.StartsWith("Logging: ") And Main.ToolStripStatusLabel3.Text <> "Logging: Table"))
+    End Sub
 End Module
