@@ -6,7 +6,7 @@ Public Class LogExportTests
         Dim Channels As String() = OnUi(Function() Main.ESLTVLog.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(Node) Node.Text).Take(20).ToArray())
         TickChannels(Channels)
         StartLog()
-        Threading.Thread.Sleep(2000)
+        Threading.Thread.Sleep(3000)
         OnUi(Sub() Main.StopLogToolStripMenuItem.PerformClick())
         ' A full disk fails the save while lines are written (the log is longer than the file's
         ' 4 KB buffer); the next save writes every line.

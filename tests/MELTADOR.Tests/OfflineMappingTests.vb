@@ -212,6 +212,9 @@ Public Class OfflineMappingTests
         IO.File.WriteAllLines(FileName, {"ELRALIX Parameter File", "Version: 1.0", "Definition: Impreza97_8", "Object: SSM Error Table", "Parameter: 92B Errors", "5", "", "Parameter: DD4 Errors", "1", ""})
         Open("SSM Error Table")
         Dim View As ESLSSMErrorView = OnUi(Function() Main.MdiChildren.OfType(Of ESLSSMErrorView)().First())
+        ' The view's own first reads are answered (its bar is full) before the file is chosen, as
+        ' a user sees; offline, a read of these volatile bytes answers 0.
+        Assert.True(WaitFor(Function() View.pbLoading.Value = View.pbLoading.Maximum))
         Dim Dialog As UserObjectSelect = LoadFile(FileName)
         OnUi(Sub() Dialog.ParamSelectButton.PerformClick())
         Assert.True(WaitFor(Function() View.lbCurrentCodes.Items.Count = 2 AndAlso View.lbStoredCodes.Items.Count = 1))
