@@ -8,9 +8,11 @@ dotnet build tests/MELTADOR.Tests -nologo -v q
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
 export MONO_IOMAP=all
 rm -rf tests/results; mkdir -p tests/results
+# -noreset: the X server stays up between a process's connections (one that resets when a
+# connection closes now and then refuses the next).
 for file in tests/MELTADOR.Tests/*Tests.vb; do
   class=$(basename "$file" .vb)
-  timeout 300 xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
+  timeout 300 xvfb-run -a -s "-screen 0 640x480x8 -noreset" mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
     tests/MELTADOR.Tests/bin/Debug/net48/MELTADOR.Tests.dll -noshadow -parallel none \
     -class "MELTADOR.Tests.$class" -xml "tests/results/$class.xml" "$@" 2>&1 |
     grep -v -e '^  at ' -e 'ThreadAbortException' -e 'Finalization of domain' -e 'NullReferenceException: Object reference not set to an instance of an object$' || true
