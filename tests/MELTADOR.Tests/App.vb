@@ -71,6 +71,31 @@ Public Module App
     End Function
 
     ''' <summary>
+    ''' A click on the map's node in the main tree, as the user opens it; returns the map's object.
+    ''' </summary>
+    Public Function Open(ByVal Name As String) As UserObject
+        Return OnUi(Function()
+                        Dim Node As TreeNode = Main.ESLTV.Nodes.Cast(Of TreeNode)().SelectMany(Function(Root) Root.Nodes.Cast(Of TreeNode)()).First(Function(Child) Child.Text = Name)
+                        Raise(Main.ESLTV, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(Node, MouseButtons.Left, 1, 0, 0))
+                        Return CType(Node.Tag, UserObject)
+                    End Function)
+    End Function
+
+    ''' <summary>
+    ''' The grid showing Map, once its object is open.
+    ''' </summary>
+    Public Function Grid(ByVal Map As Parameter) As ELRALIXDataGridView
+        Return OnUi(Function() Map.ParamdataStore.iViewUpdate.OfType(Of ELRALIXDataGridView)().First())
+    End Function
+
+    ''' <summary>
+    ''' The item of a view's context menu that shows Text.
+    ''' </summary>
+    Public Function MenuItem(ByVal View As Control, ByVal Text As String) As ToolStripItem
+        Return View.ContextMenuStrip.Items.Cast(Of ToolStripItem)().Single(Function(Item) Item.Text = Text)
+    End Function
+
+    ''' <summary>
     ''' Raises a component's event through its protected On... method, as the component itself does.
     ''' </summary>
     Public Sub Raise(ByVal Target As Object, ByVal OnEvent As String, ByVal Args As EventArgs)

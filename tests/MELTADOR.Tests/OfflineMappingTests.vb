@@ -5,21 +5,6 @@ Public Class OfflineMappingTests
         ChooseDefinition(1)
     End Sub
 
-    ''' <summary>
-    ''' A click on the map's node in the main tree, as the user opens it; returns the map's object.
-    ''' </summary>
-    Private Function Open(ByVal Name As String) As UserObject
-        Return OnUi(Function()
-                        Dim Node As TreeNode = Main.ESLTV.Nodes.Cast(Of TreeNode)().SelectMany(Function(Root) Root.Nodes.Cast(Of TreeNode)()).First(Function(Child) Child.Text = Name)
-                        Raise(Main.ESLTV, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(Node, MouseButtons.Left, 1, 0, 0))
-                        Return CType(Node.Tag, UserObject)
-                    End Function)
-    End Function
-
-    Private Function Grid(ByVal Map As Parameter) As ELRALIXDataGridView
-        Return OnUi(Function() Map.ParamdataStore.iViewUpdate.OfType(Of ELRALIXDataGridView)().First())
-    End Function
-
     <Fact>
     Public Sub EditedCellReachesStoreAndMemoryAndUndoes()
         Dim Map As Parameter = ParameterSpace.Definition.GetParameter("Fuelling (AFR)")
@@ -61,7 +46,7 @@ Public Class OfflineMappingTests
                  For Cell As Integer = 0 To 8
                      View.Rows(8 + Cell \ 3).Cells(8 + Cell Mod 3).Selected = True
                  Next
-                 View.ContextMenuStrip.Items.OfType(Of ToolStripMenuItem)().Single(Function(Item) Item.Text = "Interpolate").PerformClick()
+                 MenuItem(View, "Interpolate").PerformClick()
              End Sub)
         Assert.Equal(188, OnUi(Function() Map.ParamdataStore.GetData(8, 9)))
         OnUi(Sub() Main.UndoToolStripMenuItem.PerformClick())

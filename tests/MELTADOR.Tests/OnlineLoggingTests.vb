@@ -13,10 +13,6 @@ Public Class OnlineLoggingTests
         Return OnUi(Function() Main.MdiChildren.OfType(Of ELRALIXDigitalLogView)().Single(Function(View) View.iUserObj.Name = EngineSpeed))
     End Function
 
-    Private Function MenuItem(ByVal View As Control, ByVal Text As String) As ToolStripItem
-        Return View.ContextMenuStrip.Items.Cast(Of ToolStripItem)().Single(Function(Item) Item.Text = Text)
-    End Function
-
     Private Function OpenGrid(ByVal Name As String) As ELRALIXDataGridView
         StartOnline()
         OnUi(Sub()
