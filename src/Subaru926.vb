@@ -8,15 +8,15 @@ Public Class Subaru926
     ''' </summary>
     Function Create_Subaru926_Definition()
 
-        Dim Char33488 As String
-        Dim Char33796 As String
-        Dim Char33800 As String
-        Dim Char33804 As String
-        Dim Char33808 As String
-        Dim Char33812 As String
-        Dim Char36608 As String
-        Dim Char36656 As String
-        Dim Char36880 As String
+        Dim IgnitionAdvanceAddress As String
+        Dim RpmLimit1Address As String
+        Dim RpmLimit2Address As String
+        Dim RpmLimit3Address As String
+        Dim RpmLimit4Address As String
+        Dim RpmRestartAddress As String
+        Dim IATIgnRetardAddress As String
+        Dim IATFuelEnrichAddress As String
+        Dim LoadLimitAddress As String
         Dim speedLimit As Boolean
 
         Dim param1000 As Parameter
@@ -292,15 +292,15 @@ Public Class Subaru926
 
         '--------Map Version Addresses------------------------------------------------------------
 
-        Char33488 = "87c0"
-        Char33796 = "8466"
-        Char33800 = "8468"
-        Char33804 = "846a"
-        Char33808 = "846c"
-        Char33812 = "8470"
-        Char36608 = "8f00"
-        Char36656 = "8f10"
-        Char36880 = "88f0"
+        IgnitionAdvanceAddress = "87c0"
+        RpmLimit1Address = "8466"
+        RpmLimit2Address = "8468"
+        RpmLimit3Address = "846a"
+        RpmLimit4Address = "846c"
+        RpmRestartAddress = "8470"
+        IATIgnRetardAddress = "8f00"
+        IATFuelEnrichAddress = "8f10"
+        LoadLimitAddress = "88f0"
         speedLimit = True
         ' Firmware 0.35 places these tables at other addresses, so all nine version-dependent
         ' addresses and the speed-limit flag are switched here as one set. VB's And does not
@@ -308,15 +308,15 @@ Public Class Subaru926
         ' the IAT ignition retard table, while the 0.35 set uses 8f00 for the ignition advance
         ' map, so values from the two sets must never be mixed.
         If ECUHardware.Version.GetELRALIXMajorVersion() = 0 And ECUHardware.Version.GetELRALIXMinorVersion() = 35 Then
-            Char33488 = "8f00"
-            Char33796 = "8360"
-            Char33800 = "8362"
-            Char33804 = "8364"
-            Char33808 = "8366"
-            Char33812 = "86CD"
-            Char36608 = "8730"
-            Char36656 = "8740"
-            Char36880 = "88b0"
+            IgnitionAdvanceAddress = "8f00"
+            RpmLimit1Address = "8360"
+            RpmLimit2Address = "8362"
+            RpmLimit3Address = "8364"
+            RpmLimit4Address = "8366"
+            RpmRestartAddress = "86CD"
+            IATIgnRetardAddress = "8730"
+            IATFuelEnrichAddress = "8740"
+            LoadLimitAddress = "88b0"
             speedLimit = False
         End If
 
@@ -347,16 +347,16 @@ Public Class Subaru926
 
         '--------IAT ----------------------------------------------------
 
-        IATIgnRetard = New Parameter(Char36608, "Ignition Retard (IAT)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 16, 1, "F0", param1045)
-        IATFuelEnrich = New Parameter(Char36656, "Fuel Enrichment (IAT)", Parameter.ECUDataType.ECUSingle, New Single() {1 / 128, 0, 0}, 16, 1, "F2", param1045)
+        IATIgnRetard = New Parameter(IATIgnRetardAddress, "Ignition Retard (IAT)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 16, 1, "F0", param1045)
+        IATFuelEnrich = New Parameter(IATFuelEnrichAddress, "Fuel Enrichment (IAT)", Parameter.ECUDataType.ECUSingle, New Single() {1 / 128, 0, 0}, 16, 1, "F2", param1045)
 
         '--------RPM Limiting----------------------------------------
 
-        param35065 = New Parameter(Char33796, "RPM Limit 1 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
-        param35067 = New Parameter(Char33800, "RPM Limit 2 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
-        param35126 = New Parameter(Char33804, "RPM Limit 3 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
-        param35476 = New Parameter(Char33808, "RPM Limit 4 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
-        param35574 = New Parameter(Char33812, "RPM Restart (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        param35065 = New Parameter(RpmLimit1Address, "RPM Limit 1 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        param35067 = New Parameter(RpmLimit2Address, "RPM Limit 2 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        param35126 = New Parameter(RpmLimit3Address, "RPM Limit 3 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        param35476 = New Parameter(RpmLimit4Address, "RPM Limit 4 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        param35574 = New Parameter(RpmRestartAddress, "RPM Restart (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
 
         '--------Speed Limiting-------------------------------------
 
@@ -396,7 +396,7 @@ Public Class Subaru926
         ReInjectionParam = New Parameter("8E80", "ReInjection (Coolant Temp)", Parameter.ECUDataType.ECUSingle, New Single() {100 / 4, 0, 0}, 16, 1, "F0", Param1090)
 
         '---Load Limit---
-        param32855 = New Parameter(Char36880, "Load Limit (Engine Speed)", Parameter.ECUDataType.ECUSingle, New Single() {1 / 2, 0, 0}, 16, 1, "F1", Param1091)
+        param32855 = New Parameter(LoadLimitAddress, "Load Limit (Engine Speed)", Parameter.ECUDataType.ECUSingle, New Single() {1 / 2, 0, 0}, 16, 1, "F1", Param1091)
 
         '---BoostLimit ---
         param35092 = New Parameter("8918", "Boost Limit (Baro Press)", Parameter.ECUDataType.ECUSingle, param32772d, 8, 1, param1132)
@@ -417,7 +417,7 @@ Public Class Subaru926
         param33760 = New Parameter("84e0", "Engine Load ()(Ignition)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 16, "F0", param1178)
 
         '---Ignition Advance---
-        param33024a = New Parameter(Char33488, "Ignition Advance (Degrees)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 16, 16, "F0")
+        param33024a = New Parameter(IgnitionAdvanceAddress, "Ignition Advance (Degrees)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 16, 16, "F0")
 
         '---Total Ignition---
         param33024b = New DualParameter("8500", "Total Ignition (Degrees)", Parameter.ECUDataType.ECUSingle, New UnityConversion(), 16, 16, param33024a, Nothing)
