@@ -19,65 +19,65 @@ Public Class Subaru926
         Dim LoadLimitAddress As String
         Dim speedLimit As Boolean
 
-        Dim param1000 As Parameter
-        Dim param1001 As Parameter
-        Dim param1178 As Parameter
-        Dim param1031 As Parameter
-        Dim param1037 As Parameter
-        Dim param1037a As Parameter
-        Dim param1026 As Parameter
-        Dim param1042 As Parameter
-        Dim param1029 As Parameter
-        Dim param1046 As Parameter
-        Dim param1030 As Parameter
-        Dim param1032 As Parameter
-        Dim param1035 As Parameter
-        Dim param1059 As Parameter
-        Dim param1052 As Parameter
-        Dim param1064 As Parameter
-        Dim param1067 As Parameter
-        Dim param1082 As Parameter
+        Dim InjOpenTime As Parameter
+        Dim InjOpenLag As Parameter
+        Dim EngineLoad As Parameter
+        Dim Inj1OpenTime As Parameter
+        Dim MAFSig As Parameter
+        Dim MAFAirflow As Parameter
+        Dim TPSR As Parameter
+        Dim RequestedAFR As Parameter
+        Dim CoolantAFREnrichment As Parameter
+        Dim WideLambda As Parameter
+        Dim FuellingTrimAverage As Parameter
+        Dim FineFuelTrim As Parameter
+        Dim WastegateDuty As Parameter
+        Dim IgnitionAdvanceLog As Parameter
+        Dim IgnitionTimingParam As Parameter
+        Dim FineIgnTrim As Parameter
+        Dim TPS As Parameter
+        Dim BatteryVoltage As Parameter
         Dim IATCorr As Parameter
-        Dim param1045 As Parameter
-        Dim param1180 As Parameter
-        Dim param1037b As Parameter
-        Dim Param1090 As Parameter
-        Dim Param1091 As Parameter
-        Dim Param1072 As Parameter
-        Dim param1039 As Parameter
-        Dim param1071 As Parameter
-        Dim param1076 As Parameter
-        Dim param1131 As Parameter
-        Dim param1132 As Parameter
-        Dim param1025 As Parameter
-        Dim param1139 As Parameter
-        Dim param1140 As Parameter
-        Dim param1152 As Parameter
-        Dim param1155 As Parameter
-        Dim param1208 As Parameter
+        Dim IAT As Parameter
+        Dim VehicleSpeed As Parameter
+        Dim CoolantTemp As Parameter
+        Dim CoolantTempForTables As Parameter
+        Dim EngSpeed As Parameter
+        Dim EngSpeed50 As Parameter
+        Dim MaxLambda As Parameter
+        Dim MinLambda As Parameter
+        Dim CoarseFuelTrim As Parameter
+        Dim BaroPress As Parameter
+        Dim BaroPressForTables As Parameter
+        Dim ManifoldPress As Parameter
+        Dim IAMSearchStep As Parameter
+        Dim LoggedIgnAdvMultiplier As Parameter
+        Dim IAMAfterReset As Parameter
+        Dim IAMIgnAdvThresh As Parameter
+        Dim KnockEventCount As Parameter
         Dim CurrentMapParam As Parameter
-        Dim param1185 As Parameter
-        Dim param1187 As Parameter
-        Dim param1189 As Parameter
-        Dim param1190 As Parameter
-        Dim param1192 As Parameter
-        Dim param1191 As Parameter
+        Dim ResetOnMapSwitchParam As Parameter
+        Dim MapSwitchEnableParam As Parameter
+        Dim IgnOnTP1 As Parameter
+        Dim IgnOnTP2 As Parameter
+        Dim IgnOffTP As Parameter
+        Dim CELFlashLengthParam As Parameter
         Dim injectorScaling As Parameter
-        Dim param55000 As Parameter
-        Dim param35081 As Parameter
-        Dim param1140b As Parameter
-        Dim param32772 As Parameter
+        Dim MAFScale As Parameter
+        Dim MinSolenoidDutyParam As Parameter
+        Dim EditableIgnAdvMultiplier As Parameter
+        Dim BoostCeilingParam As Parameter
         Dim PerMapFuelScaleParam As Parameter
-        Dim param33874 As ByteSelectParameter
-        Dim param8496 As Parameter
-        Dim param8498 As Parameter
+        Dim MaflessSelect As ByteSelectParameter
+        Dim IATGradient As Parameter
+        Dim IATOffset As Parameter
         Dim IATIgnRetard As Parameter
         Dim IATFuelEnrich As Parameter
-        Dim param35065 As Parameter
-        Dim param35067 As Parameter
-        Dim param35126 As Parameter
-        Dim param35476 As Parameter
-        Dim param35574 As Parameter
+        Dim RpmLimit1 As Parameter
+        Dim RpmLimit2 As Parameter
+        Dim RpmLimit3 As Parameter
+        Dim RpmLimit4 As Parameter
+        Dim RpmRestart As Parameter
         Dim Speedlimita As Parameter
         Dim SpeedLimitb As Parameter
         Dim SpeedLimitc As Parameter
@@ -91,36 +91,36 @@ Public Class Subaru926
         Dim MAPSensorBaroGradientOffset As Parameter
         Dim MAPSensorBaroSSMGradient As Parameter
         Dim MAPSensorBaroSSMGradientOffset As Parameter
-        Dim param35093 As Parameter
-        Dim param35108 As Parameter
-        Dim param35118 As Parameter
-        Dim param35132 As Parameter
-        Dim param55296 As Parameter
+        Dim ContinuousUnderBoostGainsParam As Parameter
+        Dim BurstUnderBoostGainsParam As Parameter
+        Dim ContinuousOverBoostGainsParam As Parameter
+        Dim BurstOverBoostGainsParam As Parameter
+        Dim MAFCurve As Parameter
         Dim IdleSpeedTarget As Parameter
         Dim ReInjectionParam As Parameter
-        Dim param32855 As Parameter
-        Dim param35092 As Parameter
-        Dim param32816 As Parameter
-        Dim param33072 As Parameter
-        Dim param33040 As Parameter
+        Dim LoadLimitParam As Parameter
+        Dim BoostLimitParam As Parameter
+        Dim Fuelling As Parameter
+        Dim FuelEngSpeedAxis As Parameter
+        Dim FuelLoadAxis As Parameter
         Dim fuellingTrim As Parameter
-        Dim param1109 As Parameter
-        Dim param1110 As Parameter
-        Dim param33024 As Parameter
-        Dim param33744 As Parameter
-        Dim param33760 As Parameter
-        Dim param33024a As Parameter
-        Dim param33024b As Parameter
-        Dim param35096 As Parameter
-        Dim param35104 As Parameter
-        Dim param35112 As Parameter
-        Dim param35120 As Parameter
-        Dim param35128 As Parameter
-        Dim param35136 As Parameter
-        Dim param5176 As Parameter
-        Dim param5184 As Parameter
-        Dim param5190 As Parameter
-        Dim param33030 As Parameter
+        Dim TrimEngSpeedAxis As Parameter
+        Dim TrimLoadAxis As Parameter
+        Dim BaseIgnition As Parameter
+        Dim IgnEngSpeedAxis As Parameter
+        Dim IgnLoadAxis As Parameter
+        Dim IgnitionAdvance As Parameter
+        Dim TotalIgnition As Parameter
+        Dim BoostTargetParam As Parameter
+        Dim BoostEngSpeedAxis As Parameter
+        Dim BoostThrottleAxis As Parameter
+        Dim BoostDuty As Parameter
+        Dim DutyEngSpeedAxis As Parameter
+        Dim DutyThrottleAxis As Parameter
+        Dim KnockRetard As Parameter
+        Dim KnockEngSpeedAxis As Parameter
+        Dim KnockLoadAxis As Parameter
+        Dim SSMLogTable As Parameter
 
         Dim BoostThresh As UserObject
         Dim ContinuousUnderBoostGains As UserObject
@@ -208,87 +208,87 @@ Public Class Subaru926
         Dim New4GCommon As CreateSSMUserObject9296
 
         Dim Colls As New Collection
-        Dim param32772d As BoostConversion
-        Dim param32768 As BoostConversion
-        ' Each of these is one instance shared by several parameters. param32772d scales the
-        ' manifold pressure channel, the boost limit table and the boost target map. param32768
-        ' scales all four boost error thresholds. Changing either one changes every parameter that
-        ' holds it.
-        param32772d = New BoostConversion(-1)
-        param32768 = New BoostConversion(0)
+        Dim BoostPressureConversion As BoostConversion
+        Dim BoostErrorConversion As BoostConversion
+        ' Each of these is one instance shared by several parameters. BoostPressureConversion
+        ' scales the manifold pressure channel, the boost limit table and the boost target map.
+        ' BoostErrorConversion scales all four boost error thresholds. Changing either one changes
+        ' every parameter that holds it.
+        BoostPressureConversion = New BoostConversion(-1)
+        BoostErrorConversion = New BoostConversion(0)
 
         '--------Logger Values--------------------------------------------------------------------
 
-        param1000 = New Parameter("1302", "Inj Open Time (ms)", Parameter.ECUDataType.ECUSingle, New Single() {2.56, 0, 0}, 1, 1, "F0")
-        param1001 = New Parameter("1303", "Inj Opening Lag (ms)", Parameter.ECUDataType.ECUSingle, New Single() {0.256, 0, 0}, 1, 1, "F0")
-        param1178 = New Parameter("1305", "Engine Load", Parameter.ECUDataType.ECUSingle, New Single() {0.5, 0, 0}, 1, 1, "F1")
-        param1031 = New Parameter("1306", "Inj 1 Open Time (ms)", Parameter.ECUDataType.ECUSingle, New Single() {0.256, 0, 0}, 1, 1, "F0")
+        InjOpenTime = New Parameter("1302", "Inj Open Time (ms)", Parameter.ECUDataType.ECUSingle, New Single() {2.56, 0, 0}, 1, 1, "F0")
+        InjOpenLag = New Parameter("1303", "Inj Opening Lag (ms)", Parameter.ECUDataType.ECUSingle, New Single() {0.256, 0, 0}, 1, 1, "F0")
+        EngineLoad = New Parameter("1305", "Engine Load", Parameter.ECUDataType.ECUSingle, New Single() {0.5, 0, 0}, 1, 1, "F1")
+        Inj1OpenTime = New Parameter("1306", "Inj 1 Open Time (ms)", Parameter.ECUDataType.ECUSingle, New Single() {0.256, 0, 0}, 1, 1, "F0")
         ' 1/51.2 V per count means 256 counts span 5 V, so raw 128 reads 2.50 V. The MAF curve is
         ' paired with this channel.
-        param1037 = New Parameter("1307", "MAF Signal (V)", Parameter.ECUDataType.ECUSingle, New Single() {(1 / 51.2), 0, 0}, 1, 1, "F2")
-        param1037a = New Parameter("1308", "MAF Signal in (g/s)", Parameter.ECUDataType.ECUSingle, New Single() {(1 / 1), 0, 0}, 1, 1, "F2")
-        param1026 = New Parameter("1309", "Throttle Rate (0 to 6)", Parameter.ECUDataType.ECUSingle, New Single() {(1 / 1), 0, 0}, 1, 1, "F0")
-        param1042 = New Parameter("130A", "Map Requested (AFR)", Parameter.ECUDataType.ECUSingle, New Single() {0, 0, 1881.6}, 1, 1, "F1")
-        param1029 = New Parameter("130B", "Coolant Fuel Enrichment", Parameter.ECUDataType.ECUSingle, New Single() {(1), 0, 0}, 1, 1, "F0")
-        param1046 = New Parameter("1310", "Lambda Signal (V)", Parameter.ECUDataType.ECUSingle, New Single() {(1 / 51.2), 0, 0}, 1, 1, "F2")
-        param1030 = New Parameter("1311", "Average Lambda Fuel Correction", Parameter.ECUDataType.ECUSingle, New Single() {(1), 0, 0}, 1, 1, "F0")
-        param1032 = New Parameter("1312", "Fine Learned Fuel Correction", Parameter.ECUDataType.ECUSingle, New Single() {(1), 0, 0}, 1, 1, "F0")
+        MAFSig = New Parameter("1307", "MAF Signal (V)", Parameter.ECUDataType.ECUSingle, New Single() {(1 / 51.2), 0, 0}, 1, 1, "F2")
+        MAFAirflow = New Parameter("1308", "MAF Signal in (g/s)", Parameter.ECUDataType.ECUSingle, New Single() {(1 / 1), 0, 0}, 1, 1, "F2")
+        TPSR = New Parameter("1309", "Throttle Rate (0 to 6)", Parameter.ECUDataType.ECUSingle, New Single() {(1 / 1), 0, 0}, 1, 1, "F0")
+        RequestedAFR = New Parameter("130A", "Map Requested (AFR)", Parameter.ECUDataType.ECUSingle, New Single() {0, 0, 1881.6}, 1, 1, "F1")
+        CoolantAFREnrichment = New Parameter("130B", "Coolant Fuel Enrichment", Parameter.ECUDataType.ECUSingle, New Single() {(1), 0, 0}, 1, 1, "F0")
+        WideLambda = New Parameter("1310", "Lambda Signal (V)", Parameter.ECUDataType.ECUSingle, New Single() {(1 / 51.2), 0, 0}, 1, 1, "F2")
+        FuellingTrimAverage = New Parameter("1311", "Average Lambda Fuel Correction", Parameter.ECUDataType.ECUSingle, New Single() {(1), 0, 0}, 1, 1, "F0")
+        FineFuelTrim = New Parameter("1312", "Fine Learned Fuel Correction", Parameter.ECUDataType.ECUSingle, New Single() {(1), 0, 0}, 1, 1, "F0")
         ' At 100/256 per count, raw 128 reads 50.0 %. The calibration duty values use 0.3922
         ' instead, which is 100/255 rounded, so there raw 255 reads about 100 %.
-        param1035 = New Parameter("131E", "Wastegate Duty (%)", Parameter.ECUDataType.ECUSingle, New Single() {100 / 256, 0, 0}, 1, 1, "F1")
-        param1059 = New Parameter("1323", "Ignition advance (deg)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
-        param1052 = New Parameter("1053", "Ignition Timing", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
-        param1064 = New Parameter("1328", "Fine Learned Ign Correction (deg)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
+        WastegateDuty = New Parameter("131E", "Wastegate Duty (%)", Parameter.ECUDataType.ECUSingle, New Single() {100 / 256, 0, 0}, 1, 1, "F1")
+        IgnitionAdvanceLog = New Parameter("1323", "Ignition advance (deg)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
+        IgnitionTimingParam = New Parameter("1053", "Ignition Timing", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
+        FineIgnTrim = New Parameter("1328", "Fine Learned Ign Correction (deg)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
         ' The scale is inverted: raw 0 reads 100 % and raw 255 reads 0 %. The throttle axes of the
         ' boost target and boost duty maps are paired with this channel.
-        param1067 = New Parameter("1329", "Throttle Position (%)", Parameter.ECUDataType.ECUSingle, New Single() {(-100 / 255), 100, 0}, 1, 1, "F1")
-        param1082 = New Parameter("1335", "Battery Voltage (V)", Parameter.ECUDataType.ECUSingle, New Single() {8 / 100, 0, 0}, 1, 1, "F1")
+        TPS = New Parameter("1329", "Throttle Position (%)", Parameter.ECUDataType.ECUSingle, New Single() {(-100 / 255), 100, 0}, 1, 1, "F1")
+        BatteryVoltage = New Parameter("1335", "Battery Voltage (V)", Parameter.ECUDataType.ECUSingle, New Single() {8 / 100, 0, 0}, 1, 1, "F1")
         IATCorr = New Parameter("132F", "IAT Ignition Retard", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
         ' A LinearConversion carries its own format string, so calls using one omit the "Fx"
         ' argument. Here each count is half a degree above -28 °C: raw 0 reads -28.0 and raw 100
         ' reads 22.0. The two IAT tables use this channel as their pair.
-        param1045 = New Parameter("1330", "Intake Air Temperature", Parameter.ECUDataType.ECUSingle, New LinearConversion(1 / 2, -28, 0, "F1"), 1, 1)
-        param1180 = New Parameter("1336", "Vehicle Speed (mph)", Parameter.ECUDataType.ECUSingle, New Single() {1.2430081, 0, 0}, 1, 1, "F0")
+        IAT = New Parameter("1330", "Intake Air Temperature", Parameter.ECUDataType.ECUSingle, New LinearConversion(1 / 2, -28, 0, "F1"), 1, 1)
+        VehicleSpeed = New Parameter("1336", "Vehicle Speed (mph)", Parameter.ECUDataType.ECUSingle, New Single() {1.2430081, 0, 0}, 1, 1, "F0")
         ' Raw 0 reads -50 °C and raw 140 reads 90 °C.
-        param1037b = New Parameter("1337", "Coolant Temperature (deg C)", Parameter.ECUDataType.ECUSingle, New Single() {1, -50, 0}, 1, 1, "F1")
+        CoolantTemp = New Parameter("1337", "Coolant Temperature (deg C)", Parameter.ECUDataType.ECUSingle, New Single() {1, -50, 0}, 1, 1, "F1")
         ' Each count is 0.625 °C above -40: raw 64 reads 0 °C and raw 200 reads 85 °C. The idle
         ' target and ReInjection tables use this channel as their pair.
-        Param1090 = New Parameter("1097", "Coolant Temperature for Tables (deg C)", Parameter.ECUDataType.ECUSingle, New LinearConversion(0.625, -40, 0, "F0"), 1, 1)
-        ' At 25 per count, raw 100 reads 2500 RPM; Param1072 at 50 per count would read raw 100 as
-        ' 5000. This channel, not Param1072, is paired with every engine-speed axis and with the
+        CoolantTempForTables = New Parameter("1097", "Coolant Temperature for Tables (deg C)", Parameter.ECUDataType.ECUSingle, New LinearConversion(0.625, -40, 0, "F0"), 1, 1)
+        ' At 25 per count, raw 100 reads 2500 RPM; EngSpeed50 at 50 per count would read raw 100 as
+        ' 5000. This channel, not EngSpeed50, is paired with every engine-speed axis and with the
         ' load limit table.
-        Param1091 = New Parameter("1338", "Engine Speed (25 RPM Step)", Parameter.ECUDataType.ECUSingle, New Single() {25, 0, 0}, 1, 1, "F0")
-        Param1072 = New Parameter("1072", "Eng Spd (50 RPM Step)", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 1, 1, "F0")
-        param1039 = New Parameter("133A", "Max Lambda (V)", Parameter.ECUDataType.ECUSingle, New Single() {(1 / 51.2), 0, 0}, 1, 1, "F2")
-        param1071 = New Parameter("133B", "Min Lambda (V)", Parameter.ECUDataType.ECUSingle, New Single() {(1 / 51.2), 0, 0}, 1, 1, "F2")
+        EngSpeed = New Parameter("1338", "Engine Speed (25 RPM Step)", Parameter.ECUDataType.ECUSingle, New Single() {25, 0, 0}, 1, 1, "F0")
+        EngSpeed50 = New Parameter("1072", "Eng Spd (50 RPM Step)", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 1, 1, "F0")
+        MaxLambda = New Parameter("133A", "Max Lambda (V)", Parameter.ECUDataType.ECUSingle, New Single() {(1 / 51.2), 0, 0}, 1, 1, "F2")
+        MinLambda = New Parameter("133B", "Min Lambda (V)", Parameter.ECUDataType.ECUSingle, New Single() {(1 / 51.2), 0, 0}, 1, 1, "F2")
         ' 128 counts is the zero point: raw 0 reads -100 %, raw 128 reads 0.0 % and raw 192 reads
         ' +50 %.
-        param1076 = New Parameter("133E", "Coarse Fuel Correction (%)", Parameter.ECUDataType.ECUSingle, New Single() {(100 / 128), (-100), 0}, 1, 1, "F1")
-        param1131 = New Parameter("1340", "Barometric Pressure (mmHg)", Parameter.ECUDataType.ECUSingle, New Single() {8, 0, 0}, 1, 1, "F2")
+        CoarseFuelTrim = New Parameter("133E", "Coarse Fuel Correction (%)", Parameter.ECUDataType.ECUSingle, New Single() {(100 / 128), (-100), 0}, 1, 1, "F1")
+        BaroPress = New Parameter("1340", "Barometric Pressure (mmHg)", Parameter.ECUDataType.ECUSingle, New Single() {8, 0, 0}, 1, 1, "F2")
         ' Each count is 0.002 bar above 0.532: raw 0 reads 0.532 bar and raw 234 reads 1.000 bar.
         ' The boost limit table uses this channel as its pair.
-        param1132 = New Parameter("1297", "Barometric Pressure for Tables (bar)", Parameter.ECUDataType.ECUSingle, New LinearConversion(0.002, 0.532, 0, "F3"), 1, 1)
-        param1025 = New Parameter("1341", "Manifold Pressure in Bar", Parameter.ECUDataType.ECUSingle, param32772d, 1, 1)
+        BaroPressForTables = New Parameter("1297", "Barometric Pressure for Tables (bar)", Parameter.ECUDataType.ECUSingle, New LinearConversion(0.002, 0.532, 0, "F3"), 1, 1)
+        ManifoldPress = New Parameter("1341", "Manifold Pressure in Bar", Parameter.ECUDataType.ECUSingle, BoostPressureConversion, 1, 1)
 
-        param1139 = New Parameter("1352", "IAM Search Current Step", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
-        param1140 = New Parameter("1353", "Ignition Advance Multiplier", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
+        IAMSearchStep = New Parameter("1352", "IAM Search Current Step", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
+        LoggedIgnAdvMultiplier = New Parameter("1353", "Ignition Advance Multiplier", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
         ' These two are built among the logger channels, but they sit at 8Dxx calibration
         ' addresses. Only the IAM Control group uses them; the Data Logger does not.
-        param1152 = New Parameter("8D97", "IAM After Reset", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
-        param1155 = New Parameter("8D7E", "IAM Ign Adv Thresh", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
-        param1208 = New Parameter("13AE", "Knock Event Counter", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
+        IAMAfterReset = New Parameter("8D97", "IAM After Reset", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
+        IAMIgnAdvThresh = New Parameter("8D7E", "IAM Ign Adv Thresh", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
+        KnockEventCount = New Parameter("13AE", "Knock Event Counter", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
 
         '--------Map Switching--------------------------------------------------------------------
 
         CurrentMapParam = New Parameter("2107", "Current Map", Parameter.ECUDataType.ECUSingle, New Single() {1, 1, 0}, 1, 1, "F0")
-        param1185 = New Parameter("2118", "Reset On Map Switch", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
-        param1187 = New Parameter("211a", "Map Switch Enable", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
+        ResetOnMapSwitchParam = New Parameter("2118", "Reset On Map Switch", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
+        MapSwitchEnableParam = New Parameter("211a", "Map Switch Enable", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
         ' A word scaled by 1/1023: raw 1023 shows 1.0 and raw 512 shows about 0.5. The Ign Off
         ' threshold at 2120 is a byte scaled by 1/255 instead.
-        param1189 = New Parameter("211c", "Ign On Throttle Position 1", Parameter.ECUDataType.ECUDouble, New Single() {1 / 1023, 0, 0}, 1, 1, "F1")
-        param1190 = New Parameter("211e", "Ign On Throttle Position 2", Parameter.ECUDataType.ECUDouble, New Single() {1 / 1023, 0, 0}, 1, 1, "F1")
-        param1192 = New Parameter("2120", "Ign Off Throttle Position", Parameter.ECUDataType.ECUSingle, New Single() {1 / 255, 0, 0}, 1, 1, "F2")
-        param1191 = New Parameter("211b", "CEL Flash Length on Map Switch", Parameter.ECUDataType.ECUSingle, New Single() {1 / 255, 0, 0}, 1, 1, "F1")
+        IgnOnTP1 = New Parameter("211c", "Ign On Throttle Position 1", Parameter.ECUDataType.ECUDouble, New Single() {1 / 1023, 0, 0}, 1, 1, "F1")
+        IgnOnTP2 = New Parameter("211e", "Ign On Throttle Position 2", Parameter.ECUDataType.ECUDouble, New Single() {1 / 1023, 0, 0}, 1, 1, "F1")
+        IgnOffTP = New Parameter("2120", "Ign Off Throttle Position", Parameter.ECUDataType.ECUSingle, New Single() {1 / 255, 0, 0}, 1, 1, "F2")
+        CELFlashLengthParam = New Parameter("211b", "CEL Flash Length on Map Switch", Parameter.ECUDataType.ECUSingle, New Single() {1 / 255, 0, 0}, 1, 1, "F1")
 
         '--------Map Version Addresses------------------------------------------------------------
 
@@ -321,42 +321,42 @@ Public Class Subaru926
         End If
 
         injectorScaling = New Parameter("2122", "Injector Scale (%)", Parameter.ECUDataType.ECUDouble, New Single() {100 / 3276800, 0, 0}, 1, 1, "F2")
-        param55000 = New Parameter("800a", "MAF Scale", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0")
-        param35081 = New Parameter("8909", "Mimimum Boost Solenoid Duty (%)", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 1, 1, "F0")
-        ' This uses the same address and scaling as param1140 but is a separate instance. This one
-        ' is the editable IAM value in Knock Control; param1140 is the logged IAM channel in the
-        ' Data Logger.
-        param1140b = New Parameter("1353", "Ignition Advance Multiplier", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
+        MAFScale = New Parameter("800a", "MAF Scale", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0")
+        MinSolenoidDutyParam = New Parameter("8909", "Mimimum Boost Solenoid Duty (%)", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 1, 1, "F0")
+        ' This uses the same address and scaling as LoggedIgnAdvMultiplier but is a separate
+        ' instance. This one is the editable IAM value in Knock Control; LoggedIgnAdvMultiplier is
+        ' the logged IAM channel in the Data Logger.
+        EditableIgnAdvMultiplier = New Parameter("1353", "Ignition Advance Multiplier", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 1, "F0")
         ' Each count is 0.0425 bar above -1: raw 0 reads -1.000 and raw 100 reads 3.250.
-        param32772 = New MaxBoostParameter("2105", Parameter.ECUDataType.ECUSingle, New LinearConversion(0.0425, -1, 0, "F3"))
+        BoostCeilingParam = New MaxBoostParameter("2105", Parameter.ECUDataType.ECUSingle, New LinearConversion(0.0425, -1, 0, "F3"))
         ' Raw 32768 reads 1.000.
         PerMapFuelScaleParam = New Parameter("8078", "Per Map Fuel Scale", Parameter.ECUDataType.ECUDouble, New Single() {1 / 32768, 0, 0}, 1, 1, "F3")
 
         '--------MAFless Mode-------------------------------------------------------
 
-        param33874 = New ByteSelectParameter(8452, "MAFless Enable")
+        MaflessSelect = New ByteSelectParameter(8452, "MAFless Enable")
         ' Only the byte values 0 and 1 are offered. This constructor takes a numeric address
         ' instead of a hex string. 8452 is 0x2104, beside the boost ceiling at 2105 and the
         ' current map at 2107.
-        param33874.AddByteSelection("MAF Based Load", 0)
-        param33874.AddByteSelection("MAFless (MAP Based Load)", 1)
+        MaflessSelect.AddByteSelection("MAF Based Load", 0)
+        MaflessSelect.AddByteSelection("MAFless (MAP Based Load)", 1)
 
         '--------IAT Sensor-----------------------------------------------
-        param8496 = New Parameter("2130", "IAT Sensor Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0")
-        param8498 = New Parameter("2132", "IAT Sensor Offset", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0")
+        IATGradient = New Parameter("2130", "IAT Sensor Gradient", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0")
+        IATOffset = New Parameter("2132", "IAT Sensor Offset", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 1, "F0")
 
         '--------IAT ----------------------------------------------------
 
-        IATIgnRetard = New Parameter(IATIgnRetardAddress, "Ignition Retard (IAT)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 16, 1, "F0", param1045)
-        IATFuelEnrich = New Parameter(IATFuelEnrichAddress, "Fuel Enrichment (IAT)", Parameter.ECUDataType.ECUSingle, New Single() {1 / 128, 0, 0}, 16, 1, "F2", param1045)
+        IATIgnRetard = New Parameter(IATIgnRetardAddress, "Ignition Retard (IAT)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 16, 1, "F0", IAT)
+        IATFuelEnrich = New Parameter(IATFuelEnrichAddress, "Fuel Enrichment (IAT)", Parameter.ECUDataType.ECUSingle, New Single() {1 / 128, 0, 0}, 16, 1, "F2", IAT)
 
         '--------RPM Limiting----------------------------------------
 
-        param35065 = New Parameter(RpmLimit1Address, "RPM Limit 1 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
-        param35067 = New Parameter(RpmLimit2Address, "RPM Limit 2 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
-        param35126 = New Parameter(RpmLimit3Address, "RPM Limit 3 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
-        param35476 = New Parameter(RpmLimit4Address, "RPM Limit 4 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
-        param35574 = New Parameter(RpmRestartAddress, "RPM Restart (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        RpmLimit1 = New Parameter(RpmLimit1Address, "RPM Limit 1 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        RpmLimit2 = New Parameter(RpmLimit2Address, "RPM Limit 2 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        RpmLimit3 = New Parameter(RpmLimit3Address, "RPM Limit 3 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        RpmLimit4 = New Parameter(RpmLimit4Address, "RPM Limit 4 (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
+        RpmRestart = New Parameter(RpmRestartAddress, "RPM Restart (RPM)", Parameter.ECUDataType.ECUDouble, New Single() {0, 0, 120000000}, 1, 1, "F0")
 
         '--------Speed Limiting-------------------------------------
 
@@ -366,10 +366,10 @@ Public Class Subaru926
 
         '--------Boost Error--------------------------------------------------------------------------
 
-        BoostErrorThresh1 = New Parameter("8904", "Boost Error Threshold 1", Parameter.ECUDataType.ECUSingle, param32768, 1, 1)
-        BoostErrorThresh2 = New Parameter("8905", "Boost Error Threshold 2", Parameter.ECUDataType.ECUSingle, param32768, 1, 1)
-        BoostErrorThresh3 = New Parameter("8906", "Boost Error Threshold 3", Parameter.ECUDataType.ECUSingle, param32768, 1, 1)
-        BoostErrorThresh4 = New Parameter("8907", "Boost Error Threshold 4", Parameter.ECUDataType.ECUSingle, param32768, 1, 1)
+        BoostErrorThresh1 = New Parameter("8904", "Boost Error Threshold 1", Parameter.ECUDataType.ECUSingle, BoostErrorConversion, 1, 1)
+        BoostErrorThresh2 = New Parameter("8905", "Boost Error Threshold 2", Parameter.ECUDataType.ECUSingle, BoostErrorConversion, 1, 1)
+        BoostErrorThresh3 = New Parameter("8906", "Boost Error Threshold 3", Parameter.ECUDataType.ECUSingle, BoostErrorConversion, 1, 1)
+        BoostErrorThresh4 = New Parameter("8907", "Boost Error Threshold 4", Parameter.ECUDataType.ECUSingle, BoostErrorConversion, 1, 1)
 
         '--------MAP Sensor------------------------------------------------------------------------
 
@@ -382,61 +382,61 @@ Public Class Subaru926
 
         '--------Boost Dynamics-----------------------------------------------------------------
 
-        param35093 = New Parameter("8930", "Continuous Under Boost Gains", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 4, 1, "F1")
-        param35108 = New Parameter("8934", "Burst Under Boost Gains", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 4, 1, "F1")
-        param35118 = New Parameter("8938", "Continuous Over Boost Gains", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 4, 1, "F1", Nothing)
-        param35132 = New Parameter("893c", "Burst Over Boost Gains", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 4, 1, "F1", Nothing)
+        ContinuousUnderBoostGainsParam = New Parameter("8930", "Continuous Under Boost Gains", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 4, 1, "F1")
+        BurstUnderBoostGainsParam = New Parameter("8934", "Burst Under Boost Gains", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 4, 1, "F1")
+        ContinuousOverBoostGainsParam = New Parameter("8938", "Continuous Over Boost Gains", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 4, 1, "F1", Nothing)
+        BurstOverBoostGainsParam = New Parameter("893c", "Burst Over Boost Gains", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 4, 1, "F1", Nothing)
 
         '--------MAF Calibration------------------------------------------------
 
-        param55296 = New Parameter("8080", "MAF Curve (MAF Voltage)", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 64, "F0", param1037)
+        MAFCurve = New Parameter("8080", "MAF Curve (MAF Voltage)", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 1, 64, "F0", MAFSig)
 
         '---Idle---
-        IdleSpeedTarget = New Parameter("8A70", "Engine Speed Target at Idle (Coolant Temp)", Parameter.ECUDataType.ECUSingle, New Single() {12.5, 0, 0}, 16, 1, "F0", Param1090)
-        ReInjectionParam = New Parameter("8E80", "ReInjection (Coolant Temp)", Parameter.ECUDataType.ECUSingle, New Single() {100 / 4, 0, 0}, 16, 1, "F0", Param1090)
+        IdleSpeedTarget = New Parameter("8A70", "Engine Speed Target at Idle (Coolant Temp)", Parameter.ECUDataType.ECUSingle, New Single() {12.5, 0, 0}, 16, 1, "F0", CoolantTempForTables)
+        ReInjectionParam = New Parameter("8E80", "ReInjection (Coolant Temp)", Parameter.ECUDataType.ECUSingle, New Single() {100 / 4, 0, 0}, 16, 1, "F0", CoolantTempForTables)
 
         '---Load Limit---
-        param32855 = New Parameter(LoadLimitAddress, "Load Limit (Engine Speed)", Parameter.ECUDataType.ECUSingle, New Single() {1 / 2, 0, 0}, 16, 1, "F1", Param1091)
+        LoadLimitParam = New Parameter(LoadLimitAddress, "Load Limit (Engine Speed)", Parameter.ECUDataType.ECUSingle, New Single() {1 / 2, 0, 0}, 16, 1, "F1", EngSpeed)
 
         '---BoostLimit ---
-        param35092 = New Parameter("8918", "Boost Limit (Baro Press)", Parameter.ECUDataType.ECUSingle, param32772d, 8, 1, param1132)
+        BoostLimitParam = New Parameter("8918", "Boost Limit (Baro Press)", Parameter.ECUDataType.ECUSingle, BoostPressureConversion, 8, 1, BaroPressForTables)
 
         '---Fuel Map---
-        param32816 = New Parameter("8120", "Fuelling (AFR)", Parameter.ECUDataType.ECUSingle, New Single() {0, 0, 1881.6}, 16, 16, "F1")
-        param33072 = New Parameter("8100", "Engine Speed (RPM)(Fuel)", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 16, 1, "F0", Param1091)
-        param33040 = New Parameter("8110", "Engine Load ()(Fuel)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 16, "F0", param1178)
+        Fuelling = New Parameter("8120", "Fuelling (AFR)", Parameter.ECUDataType.ECUSingle, New Single() {0, 0, 1881.6}, 16, 16, "F1")
+        FuelEngSpeedAxis = New Parameter("8100", "Engine Speed (RPM)(Fuel)", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 16, 1, "F0", EngSpeed)
+        FuelLoadAxis = New Parameter("8110", "Engine Load ()(Fuel)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 16, "F0", EngineLoad)
 
         '---Fuel Trims---
         fuellingTrim = New Parameter("13b0", "Fuelling Trim (AFR)", Parameter.ECUDataType.ECUDouble, New Single() {100 / 32768, 0, 0}, 8, 8, "F2")
-        param1109 = New Parameter("8680", "Engine Speed (RPM)(Trim)", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 8, 1, "F0", Param1091)
-        param1110 = New Parameter("8688", "Engine Load ()(Trim)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 8, "F0", param1178)
+        TrimEngSpeedAxis = New Parameter("8680", "Engine Speed (RPM)(Trim)", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 8, 1, "F0", EngSpeed)
+        TrimLoadAxis = New Parameter("8688", "Engine Load ()(Trim)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 8, "F0", EngineLoad)
 
         '---Ignition Base Map---
-        param33024 = New Parameter("8500", "Base Ignition (Degrees)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 16, 16, "F0")
-        param33744 = New Parameter("84d0", "Engine Speed (RPM)(Ignition))", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 16, 1, "F0", Param1091)
-        param33760 = New Parameter("84e0", "Engine Load ()(Ignition)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 16, "F0", param1178)
+        BaseIgnition = New Parameter("8500", "Base Ignition (Degrees)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 16, 16, "F0")
+        IgnEngSpeedAxis = New Parameter("84d0", "Engine Speed (RPM)(Ignition))", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 16, 1, "F0", EngSpeed)
+        IgnLoadAxis = New Parameter("84e0", "Engine Load ()(Ignition)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 16, "F0", EngineLoad)
 
         '---Ignition Advance---
-        param33024a = New Parameter(IgnitionAdvanceAddress, "Ignition Advance (Degrees)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 16, 16, "F0")
+        IgnitionAdvance = New Parameter(IgnitionAdvanceAddress, "Ignition Advance (Degrees)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 16, 16, "F0")
 
         '---Total Ignition---
-        param33024b = New DualParameter("8500", "Total Ignition (Degrees)", Parameter.ECUDataType.ECUSingle, New UnityConversion(), 16, 16, param33024a, Nothing)
+        TotalIgnition = New DualParameter("8500", "Total Ignition (Degrees)", Parameter.ECUDataType.ECUSingle, New UnityConversion(), 16, 16, IgnitionAdvance, Nothing)
 
         '---Boost Target ---
-        param35096 = New Parameter("8940", "Boost (Bar)", Parameter.ECUDataType.ECUSingle, param32772d, 8, 8)
-        param35104 = New Parameter("8920", "Engine Speed (RPM)(Boost)", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 8, 1, "F0", Param1091)
-        param35112 = New Parameter("8928", "Throttle (%)(Boost)", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 1, 8, "F0", param1067)
+        BoostTargetParam = New Parameter("8940", "Boost (Bar)", Parameter.ECUDataType.ECUSingle, BoostPressureConversion, 8, 8)
+        BoostEngSpeedAxis = New Parameter("8920", "Engine Speed (RPM)(Boost)", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 8, 1, "F0", EngSpeed)
+        BoostThrottleAxis = New Parameter("8928", "Throttle (%)(Boost)", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 1, 8, "F0", TPS)
 
         '---Boost Duty ---
-        param35120 = New Parameter("89a0", "Boost Duty (%)", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 8, 8, "F1")
-        param35128 = New Parameter("8990", "Engine Speed (RPM)(Duty)", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 8, 1, "F0", Param1091)
-        param35136 = New Parameter("8998", "Throttle (%)(Duty)", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 1, 8, "F0", param1067)
+        BoostDuty = New Parameter("89a0", "Boost Duty (%)", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 8, 8, "F1")
+        DutyEngSpeedAxis = New Parameter("8990", "Engine Speed (RPM)(Duty)", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 8, 1, "F0", EngSpeed)
+        DutyThrottleAxis = New Parameter("8998", "Throttle (%)(Duty)", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 1, 8, "F0", TPS)
 
         '--------Knock Control--------------------------------------------------------------------------------
 
-        param5176 = New Parameter("1430", "Knock (Degrees)", Parameter.ECUDataType.ECUSignedSingle, New Single() {0.25, 0, 0}, 8, 8, "F2")
-        param5184 = New Parameter("8700", "Engine Speed (RPM)(Knock))", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 8, 1, "F0", Param1091)
-        param5190 = New Parameter("8708", "Engine Load ()(Knock)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 8, "F0", param1178)
+        KnockRetard = New Parameter("1430", "Knock (Degrees)", Parameter.ECUDataType.ECUSignedSingle, New Single() {0.25, 0, 0}, 8, 8, "F2")
+        KnockEngSpeedAxis = New Parameter("8700", "Engine Speed (RPM)(Knock))", Parameter.ECUDataType.ECUSingle, New Single() {50, 0, 0}, 8, 1, "F0", EngSpeed)
+        KnockLoadAxis = New Parameter("8708", "Engine Load ()(Knock)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 8, "F0", EngineLoad)
 
         '--------User Objects--------------------------------------------------------------------------
 
@@ -447,16 +447,16 @@ Public Class Subaru926
         BoostThresh.Add(BoostErrorThresh4)
 
         ContinuousUnderBoostGains = New UserObject("Continuous Under Boost Gains", UserObject.UserObjectType.TwoDArray, False)
-        ContinuousUnderBoostGains.Add(param35093)
+        ContinuousUnderBoostGains.Add(ContinuousUnderBoostGainsParam)
 
         BurstUnderBoostGains = New UserObject("Burst Under Boost Gains", UserObject.UserObjectType.TwoDArray, False)
-        BurstUnderBoostGains.Add(param35108)
+        BurstUnderBoostGains.Add(BurstUnderBoostGainsParam)
 
         ContinuousOverBoostGains = New UserObject("Continuous Over Boost Gains", UserObject.UserObjectType.TwoDArray, False)
-        ContinuousOverBoostGains.Add(param35118)
+        ContinuousOverBoostGains.Add(ContinuousOverBoostGainsParam)
 
         BurstOverBoostGains = New UserObject("Burst Over Boost Gains", UserObject.UserObjectType.TwoDArray, False)
-        BurstOverBoostGains.Add(param35132)
+        BurstOverBoostGains.Add(BurstOverBoostGainsParam)
 
         ' The third argument is False for every group in this file except Current Map, Fuel Trims,
         ' Total Ignition Map and Knock Control Map.
@@ -464,30 +464,30 @@ Public Class Subaru926
         CurrentMap.Add(CurrentMapParam)
 
         ResetOnMapSwitch = New UserObject("Reset On Map Switch", UserObject.UserObjectType.OneDValue, False)
-        ResetOnMapSwitch.Add(param1185)
+        ResetOnMapSwitch.Add(ResetOnMapSwitchParam)
 
         MapSwitchEnable = New UserObject("Map Switch Enable", UserObject.UserObjectType.OneDValue, False)
-        MapSwitchEnable.Add(param1187)
+        MapSwitchEnable.Add(MapSwitchEnableParam)
 
         MapSwitchTPThresholds = New UserObject("MAP Switch TP Thresholds", UserObject.UserObjectType.OneDCollection, False)
         ' These are added in display order, Ign Off first, which differs from address order (211c,
         ' 211e, 2120).
-        MapSwitchTPThresholds.Add(param1192)
-        MapSwitchTPThresholds.Add(param1189)
-        MapSwitchTPThresholds.Add(param1190)
+        MapSwitchTPThresholds.Add(IgnOffTP)
+        MapSwitchTPThresholds.Add(IgnOnTP1)
+        MapSwitchTPThresholds.Add(IgnOnTP2)
 
         CELFlashLength = New UserObject("Length of CEL pulse Map Switch", UserObject.UserObjectType.OneDValue, False)
-        CELFlashLength.Add(param1191)
+        CELFlashLength.Add(CELFlashLengthParam)
 
         IATSensorParams = New UserObject("IAT Sensor Parameters", UserObject.UserObjectType.OneDCollection, False)
-        IATSensorParams.Add(param8496)
-        IATSensorParams.Add(param8498)
+        IATSensorParams.Add(IATGradient)
+        IATSensorParams.Add(IATOffset)
 
         PerMapFuelScale = New UserObject("Per Map Fuel Scale", UserObject.UserObjectType.OneDValue, False)
         PerMapFuelScale.Add(PerMapFuelScaleParam)
 
         MAFlessEnable = New UserObject("MAFless Enable", UserObject.UserObjectType.ByteSelList, False)
-        MAFlessEnable.Add(param33874)
+        MAFlessEnable.Add(MaflessSelect)
 
         IgnitionRetard = New UserObject("Ignition Retard", UserObject.UserObjectType.TwoDArray, False)
         IgnitionRetard.Add(IATIgnRetard)
@@ -496,19 +496,19 @@ Public Class Subaru926
         FuelEnrich.Add(IATFuelEnrich)
 
         BoostCeiling = New UserObject("Boost Ceiling", UserObject.UserObjectType.OneDValue, False)
-        BoostCeiling.Add(param32772)
+        BoostCeiling.Add(BoostCeilingParam)
 
         MAF_Cal = New UserObject("MAF Calibration", UserObject.UserObjectType.TwoDArray, False)
-        MAF_Cal.Add(param55296)
+        MAF_Cal.Add(MAFCurve)
 
         InjectorScaleUO = New UserObject("Injector Scale", UserObject.UserObjectType.OneDValue, False)
         InjectorScaleUO.Add(injectorScaling)
 
         IAMValue = New UserObject("IAM", UserObject.UserObjectType.OneDValue, False)
-        IAMValue.Add(param1140b)
+        IAMValue.Add(EditableIgnAdvMultiplier)
 
         MinSolenoidDuty = New UserObject("Minimum Solenoid Duty", UserObject.UserObjectType.OneDValue, False)
-        MinSolenoidDuty.Add(param35081)
+        MinSolenoidDuty.Add(MinSolenoidDutyParam)
 
         SpeedLimiting = New UserObject("Vehicle Speed Limit", UserObject.UserObjectType.OneDCollection, False)
         SpeedLimiting.Add(Speedlimita)
@@ -516,11 +516,11 @@ Public Class Subaru926
         SpeedLimiting.Add(SpeedLimitc)
 
         RPMLimiting = New UserObject("Engine Speed Limit", UserObject.UserObjectType.OneDCollection, False)
-        RPMLimiting.Add(param35065)
-        RPMLimiting.Add(param35067)
-        RPMLimiting.Add(param35126)
-        RPMLimiting.Add(param35476)
-        RPMLimiting.Add(param35574)
+        RPMLimiting.Add(RpmLimit1)
+        RPMLimiting.Add(RpmLimit2)
+        RPMLimiting.Add(RpmLimit3)
+        RPMLimiting.Add(RpmLimit4)
+        RPMLimiting.Add(RpmRestart)
 
         IdleUO = New UserObject("Idle", UserObject.UserObjectType.TwoDArray, False)
         IdleUO.Add(IdleSpeedTarget)
@@ -529,10 +529,10 @@ Public Class Subaru926
         ReInjectionUO.Add(ReInjectionParam)
 
         LoadLimit = New UserObject("Load Limit", UserObject.UserObjectType.TwoDArray, False)
-        LoadLimit.Add(param32855)
+        LoadLimit.Add(LoadLimitParam)
 
         BoostLimit = New UserObject("Boost Limit", UserObject.UserObjectType.TwoDArray, False)
-        BoostLimit.Add(param35092)
+        BoostLimit.Add(BoostLimitParam)
 
         MAPSensor = New UserObject("MAP Sensor", UserObject.UserObjectType.OneDCollection, False)
         MAPSensor.Add(MAPSensorBoostGradient)
@@ -543,51 +543,51 @@ Public Class Subaru926
         MAPSensor.Add(MAPSensorBaroSSMGradientOffset)
 
         IAMControl = New UserObject("IAM Control", UserObject.UserObjectType.OneDCollection, False)
-        IAMControl.Add(param1152)
-        IAMControl.Add(param1155)
+        IAMControl.Add(IAMAfterReset)
+        IAMControl.Add(IAMIgnAdvThresh)
 
         MAFSensorParameters = New UserObject("MAF Sensor Scale", UserObject.UserObjectType.OneDValue, False)
-        MAFSensorParameters.Add(param55000)
+        MAFSensorParameters.Add(MAFScale)
 
         FuelMap = New UserObject("Fuel Map", UserObject.UserObjectType.ThreeDMap, False)
-        FuelMap.Add(param32816)
-        FuelMap.Add(param33072)
-        FuelMap.Add(param33040)
+        FuelMap.Add(Fuelling)
+        FuelMap.Add(FuelEngSpeedAxis)
+        FuelMap.Add(FuelLoadAxis)
 
         FuelTrimUO = New UserObject("Fuel Trims", UserObject.UserObjectType.ThreeDMap, True)
         FuelTrimUO.Add(fuellingTrim)
-        FuelTrimUO.Add(param1109)
-        FuelTrimUO.Add(param1110)
+        FuelTrimUO.Add(TrimEngSpeedAxis)
+        FuelTrimUO.Add(TrimLoadAxis)
 
         IgnitionBaseMap = New UserObject("Ignition Base Map", UserObject.UserObjectType.ThreeDMap, False)
-        IgnitionBaseMap.Add(param33024)
-        IgnitionBaseMap.Add(param33744)
-        IgnitionBaseMap.Add(param33760)
+        IgnitionBaseMap.Add(BaseIgnition)
+        IgnitionBaseMap.Add(IgnEngSpeedAxis)
+        IgnitionBaseMap.Add(IgnLoadAxis)
 
         IgnitionAdvanceMap = New UserObject("Ignition Advance Map", UserObject.UserObjectType.ThreeDMap, False)
-        IgnitionAdvanceMap.Add(param33024a)
-        IgnitionAdvanceMap.Add(param33744)
-        IgnitionAdvanceMap.Add(param33760)
+        IgnitionAdvanceMap.Add(IgnitionAdvance)
+        IgnitionAdvanceMap.Add(IgnEngSpeedAxis)
+        IgnitionAdvanceMap.Add(IgnLoadAxis)
 
         IgnitionTotalMap = New UserObject("Total Ignition Map", UserObject.UserObjectType.ThreeDMap, True)
-        IgnitionTotalMap.Add(param33024b)
-        IgnitionTotalMap.Add(param33744)
-        IgnitionTotalMap.Add(param33760)
+        IgnitionTotalMap.Add(TotalIgnition)
+        IgnitionTotalMap.Add(IgnEngSpeedAxis)
+        IgnitionTotalMap.Add(IgnLoadAxis)
 
         BoostTarget = New UserObject("Boost Target Map", UserObject.UserObjectType.ThreeDMap, False)
-        BoostTarget.Add(param35096)
-        BoostTarget.Add(param35104)
-        BoostTarget.Add(param35112)
+        BoostTarget.Add(BoostTargetParam)
+        BoostTarget.Add(BoostEngSpeedAxis)
+        BoostTarget.Add(BoostThrottleAxis)
 
         BoostDutyMap = New UserObject("Boost Duty Map", UserObject.UserObjectType.ThreeDMap, False)
-        BoostDutyMap.Add(param35120)
-        BoostDutyMap.Add(param35128)
-        BoostDutyMap.Add(param35136)
+        BoostDutyMap.Add(BoostDuty)
+        BoostDutyMap.Add(DutyEngSpeedAxis)
+        BoostDutyMap.Add(DutyThrottleAxis)
 
         KnockControlMap = New UserObject("Knock Control Map", UserObject.UserObjectType.ThreeDMap, True)
-        KnockControlMap.Add(param5176)
-        KnockControlMap.Add(param5184)
-        KnockControlMap.Add(param5190)
+        KnockControlMap.Add(KnockRetard)
+        KnockControlMap.Add(KnockEngSpeedAxis)
+        KnockControlMap.Add(KnockLoadAxis)
 
         '--------Tree--------------------------------------------------------------------------
 
@@ -668,112 +668,112 @@ Public Class Subaru926
 
         '--- Logger Parameters ---
 
-        param33030 = New Parameter("2200", "SSM Log Table", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, &H1F, 1, "F0")
+        SSMLogTable = New Parameter("2200", "SSM Log Table", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, &H1F, 1, "F0")
         Dim LogParameters As New UserObject("Table Logger", UserObject.UserObjectType.LogParam, False)
 
-        LogParameters.Add(param33030)
+        LogParameters.Add(SSMLogTable)
 
         '-------------------Data Logger-----------------------------------------------------
 
         InjectorOpeningTimes = New UserObject("Injector Opening Time (ms)", UserObject.UserObjectType.LogParam, False)
-        InjectorOpeningTimes.Add(param1000)
+        InjectorOpeningTimes.Add(InjOpenTime)
 
         InjectorOpeningLag = New UserObject("Injector Opening Lag (ms)", UserObject.UserObjectType.LogParam, False)
-        InjectorOpeningLag.Add(param1001)
+        InjectorOpeningLag.Add(InjOpenLag)
 
         LoadVal = New UserObject("Engine Load", UserObject.UserObjectType.LogParam, False)
-        LoadVal.Add(param1178)
+        LoadVal.Add(EngineLoad)
 
         param33077 = New UserObject("Injector 1 Opening Time (ms)", UserObject.UserObjectType.LogParam, False)
-        param33077.Add(param1031)
+        param33077.Add(Inj1OpenTime)
 
         ' Chr(176) gives the degree sign under the usual Windows-1252 code page.
         IgnitionTiming = New UserObject("Ignition Timing (" & Chr(176) & ")", UserObject.UserObjectType.LogParam, False)
-        IgnitionTiming.Add(param1052)
+        IgnitionTiming.Add(IgnitionTimingParam)
 
         param33091 = New UserObject("MAF Signal", UserObject.UserObjectType.LogParam, False)
-        param33091.Add(param1037)
+        param33091.Add(MAFSig)
 
         param33098a = New UserObject("MAF Measure", UserObject.UserObjectType.LogParam, False)
-        param33098a.Add(param1037a)
+        param33098a.Add(MAFAirflow)
 
         ThrottleRate = New UserObject("Throttle Rate", UserObject.UserObjectType.LogParam, False)
-        ThrottleRate.Add(param1026)
+        ThrottleRate.Add(TPSR)
 
         CurrentAFR = New UserObject("Current AFR", UserObject.UserObjectType.LogParam, False)
-        CurrentAFR.Add(param1042)
+        CurrentAFR.Add(RequestedAFR)
 
         param33883 = New UserObject("Temp Correction (" & Chr(176) & "C)", UserObject.UserObjectType.LogParam, False)
-        param33883.Add(param1029)
+        param33883.Add(CoolantAFREnrichment)
 
         param33109 = New UserObject("Lambda Signal", UserObject.UserObjectType.LogParam, False)
-        param33109.Add(param1046)
+        param33109.Add(WideLambda)
 
         param33112 = New UserObject("Avg CL Fuel Correction", UserObject.UserObjectType.LogParam, False)
-        param33112.Add(param1030)
+        param33112.Add(FuellingTrimAverage)
 
         param33114 = New UserObject("Fine Fuel Correction", UserObject.UserObjectType.LogParam, False)
-        param33114.Add(param1032)
+        param33114.Add(FineFuelTrim)
 
         param33689 = New UserObject("Wastegate Duty (%)", UserObject.UserObjectType.LogParam, False)
-        param33689.Add(param1035)
+        param33689.Add(WastegateDuty)
 
         param33118 = New UserObject("Fine Ign Correction (" & Chr(176) & "C)", UserObject.UserObjectType.LogParam, False)
-        param33118.Add(param1064)
+        param33118.Add(FineIgnTrim)
 
         PercentThrottlePosition = New UserObject("Throttle Position (%)", UserObject.UserObjectType.LogParam, False)
-        PercentThrottlePosition.Add(param1067)
+        PercentThrottlePosition.Add(TPS)
 
         param33889 = New UserObject("Intake Air Temperature (" & Chr(176) & "C)", UserObject.UserObjectType.LogParam, False)
-        param33889.Add(param1045)
+        param33889.Add(IAT)
 
         param33890a = New UserObject("IAT Ignition Retard (" & Chr(176) & ")", UserObject.UserObjectType.LogParam, False)
         param33890a.Add(IATCorr)
 
         param33536 = New UserObject("Vehicle Speed (mph)", UserObject.UserObjectType.LogParam, False)
-        param33536.Add(param1180)
+        param33536.Add(VehicleSpeed)
 
         ECT = New UserObject("Coolant Temp (" & Chr(176) & "C)", UserObject.UserObjectType.LogParam, False)
-        ECT.Add(param1037b)
+        ECT.Add(CoolantTemp)
 
         CoolantLUT = New UserObject("Coolant Temp (LUT)", UserObject.UserObjectType.LogParam, False)
-        CoolantLUT.Add(Param1090)
+        CoolantLUT.Add(CoolantTempForTables)
 
         param33541 = New UserObject("Engine Speed (25 rpm step)", UserObject.UserObjectType.LogParam, False)
-        param33541.Add(Param1091)
+        param33541.Add(EngSpeed)
 
         param33538 = New UserObject("Engine Speed (50 rpm step)", UserObject.UserObjectType.LogParam, False)
-        param33538.Add(Param1072)
+        param33538.Add(EngSpeed50)
 
         param33900 = New UserObject("Max Lambda", UserObject.UserObjectType.LogParam, False)
-        param33900.Add(param1039)
+        param33900.Add(MaxLambda)
 
         param33903 = New UserObject("Min Lambda", UserObject.UserObjectType.LogParam, False)
-        param33903.Add(param1071)
+        param33903.Add(MinLambda)
 
         param33909 = New UserObject("Coarse Fuel", UserObject.UserObjectType.LogParam, False)
-        param33909.Add(param1076)
+        param33909.Add(CoarseFuelTrim)
 
         BaroPressure = New UserObject("Barometric Pressure (Bar)", UserObject.UserObjectType.LogParam, False)
-        BaroPressure.Add(param1131)
+        BaroPressure.Add(BaroPress)
 
         BaroPressLUT = New UserObject("Barometric Pressure (LUT)", UserObject.UserObjectType.LogParam, False)
-        BaroPressLUT.Add(param1132)
+        BaroPressLUT.Add(BaroPressForTables)
 
         InCylinderPress = New UserObject("Manifold Pressure (Bar)", UserObject.UserObjectType.LogParam, False)
-        InCylinderPress.Add(param1025)
+        InCylinderPress.Add(ManifoldPress)
 
         param33417 = New UserObject("IAM Search Step", UserObject.UserObjectType.LogParam, False)
-        param33417.Add(param1139)
+        param33417.Add(IAMSearchStep)
 
         IAM = New UserObject("IAM", UserObject.UserObjectType.LogParam, False)
-        IAM.Add(param1140)
+        IAM.Add(LoggedIgnAdvMultiplier)
 
         param33434 = New UserObject("Battery Voltage (V)", UserObject.UserObjectType.LogParam, False)
-        param33434.Add(param1082)
+        param33434.Add(BatteryVoltage)
 
         KnockCount = New UserObject("Cyclical Knock Count", UserObject.UserObjectType.LogParam, False)
-        KnockCount.Add(param1208)
+        KnockCount.Add(KnockEventCount)
 
         Dim DataLogger As New TreeObject("Data Logger")
         DataLogger.Add(param33541)
