@@ -162,35 +162,35 @@ Public Class Subaru926
         Dim InjectorOpeningTimes As UserObject
         Dim InjectorOpeningLag As UserObject
         Dim LoadVal As UserObject
-        Dim param33077 As UserObject
+        Dim Injector1OpeningTime As UserObject
         Dim IgnitionTiming As UserObject
-        Dim param33091 As UserObject
-        Dim param33098a As UserObject
+        Dim MAFSignal As UserObject
+        Dim MAFMeasure As UserObject
         Dim ThrottleRate As UserObject
         Dim CurrentAFR As UserObject
-        Dim param33883 As UserObject
-        Dim param33109 As UserObject
-        Dim param33112 As UserObject
-        Dim param33114 As UserObject
-        Dim param33689 As UserObject
-        Dim param33118 As UserObject
+        Dim TempCorrection As UserObject
+        Dim LambdaSignal As UserObject
+        Dim AvgCLFuelCorrection As UserObject
+        Dim FineFuelCorrection As UserObject
+        Dim WastegateDutyLog As UserObject
+        Dim FineIgnCorrection As UserObject
         Dim PercentThrottlePosition As UserObject
-        Dim param33889 As UserObject
-        Dim param33890a As UserObject
-        Dim param33536 As UserObject
+        Dim IntakeAirTemp As UserObject
+        Dim IATIgnRetardLog As UserObject
+        Dim VehicleSpeedLog As UserObject
         Dim ECT As UserObject
         Dim CoolantLUT As UserObject
-        Dim param33541 As UserObject
-        Dim param33538 As UserObject
-        Dim param33900 As UserObject
-        Dim param33903 As UserObject
-        Dim param33909 As UserObject
+        Dim EngSpeedLog As UserObject
+        Dim EngSpeed50Log As UserObject
+        Dim MaxLambdaLog As UserObject
+        Dim MinLambdaLog As UserObject
+        Dim CoarseFuel As UserObject
         Dim BaroPressure As UserObject
         Dim BaroPressLUT As UserObject
         Dim InCylinderPress As UserObject
-        Dim param33417 As UserObject
+        Dim IAMSearchStepLog As UserObject
         Dim IAM As UserObject
-        Dim param33434 As UserObject
+        Dim BatteryVoltageLog As UserObject
         Dim KnockCount As UserObject
 
         Dim Fuel As TreeObject
@@ -684,18 +684,18 @@ Public Class Subaru926
         LoadVal = New UserObject("Engine Load", UserObject.UserObjectType.LogParam, False)
         LoadVal.Add(EngineLoad)
 
-        param33077 = New UserObject("Injector 1 Opening Time (ms)", UserObject.UserObjectType.LogParam, False)
-        param33077.Add(Inj1OpenTime)
+        Injector1OpeningTime = New UserObject("Injector 1 Opening Time (ms)", UserObject.UserObjectType.LogParam, False)
+        Injector1OpeningTime.Add(Inj1OpenTime)
 
         ' Chr(176) gives the degree sign under the usual Windows-1252 code page.
         IgnitionTiming = New UserObject("Ignition Timing (" & Chr(176) & ")", UserObject.UserObjectType.LogParam, False)
         IgnitionTiming.Add(IgnitionTimingParam)
 
-        param33091 = New UserObject("MAF Signal", UserObject.UserObjectType.LogParam, False)
-        param33091.Add(MAFSig)
+        MAFSignal = New UserObject("MAF Signal", UserObject.UserObjectType.LogParam, False)
+        MAFSignal.Add(MAFSig)
 
-        param33098a = New UserObject("MAF Measure", UserObject.UserObjectType.LogParam, False)
-        param33098a.Add(MAFAirflow)
+        MAFMeasure = New UserObject("MAF Measure", UserObject.UserObjectType.LogParam, False)
+        MAFMeasure.Add(MAFAirflow)
 
         ThrottleRate = New UserObject("Throttle Rate", UserObject.UserObjectType.LogParam, False)
         ThrottleRate.Add(TPSR)
@@ -703,35 +703,35 @@ Public Class Subaru926
         CurrentAFR = New UserObject("Current AFR", UserObject.UserObjectType.LogParam, False)
         CurrentAFR.Add(RequestedAFR)
 
-        param33883 = New UserObject("Temp Correction (" & Chr(176) & "C)", UserObject.UserObjectType.LogParam, False)
-        param33883.Add(CoolantAFREnrichment)
+        TempCorrection = New UserObject("Temp Correction (" & Chr(176) & "C)", UserObject.UserObjectType.LogParam, False)
+        TempCorrection.Add(CoolantAFREnrichment)
 
-        param33109 = New UserObject("Lambda Signal", UserObject.UserObjectType.LogParam, False)
-        param33109.Add(WideLambda)
+        LambdaSignal = New UserObject("Lambda Signal", UserObject.UserObjectType.LogParam, False)
+        LambdaSignal.Add(WideLambda)
 
-        param33112 = New UserObject("Avg CL Fuel Correction", UserObject.UserObjectType.LogParam, False)
-        param33112.Add(FuellingTrimAverage)
+        AvgCLFuelCorrection = New UserObject("Avg CL Fuel Correction", UserObject.UserObjectType.LogParam, False)
+        AvgCLFuelCorrection.Add(FuellingTrimAverage)
 
-        param33114 = New UserObject("Fine Fuel Correction", UserObject.UserObjectType.LogParam, False)
-        param33114.Add(FineFuelTrim)
+        FineFuelCorrection = New UserObject("Fine Fuel Correction", UserObject.UserObjectType.LogParam, False)
+        FineFuelCorrection.Add(FineFuelTrim)
 
-        param33689 = New UserObject("Wastegate Duty (%)", UserObject.UserObjectType.LogParam, False)
-        param33689.Add(WastegateDuty)
+        WastegateDutyLog = New UserObject("Wastegate Duty (%)", UserObject.UserObjectType.LogParam, False)
+        WastegateDutyLog.Add(WastegateDuty)
 
-        param33118 = New UserObject("Fine Ign Correction (" & Chr(176) & "C)", UserObject.UserObjectType.LogParam, False)
-        param33118.Add(FineIgnTrim)
+        FineIgnCorrection = New UserObject("Fine Ign Correction (" & Chr(176) & "C)", UserObject.UserObjectType.LogParam, False)
+        FineIgnCorrection.Add(FineIgnTrim)
 
         PercentThrottlePosition = New UserObject("Throttle Position (%)", UserObject.UserObjectType.LogParam, False)
         PercentThrottlePosition.Add(TPS)
 
-        param33889 = New UserObject("Intake Air Temperature (" & Chr(176) & "C)", UserObject.UserObjectType.LogParam, False)
-        param33889.Add(IAT)
+        IntakeAirTemp = New UserObject("Intake Air Temperature (" & Chr(176) & "C)", UserObject.UserObjectType.LogParam, False)
+        IntakeAirTemp.Add(IAT)
 
-        param33890a = New UserObject("IAT Ignition Retard (" & Chr(176) & ")", UserObject.UserObjectType.LogParam, False)
-        param33890a.Add(IATCorr)
+        IATIgnRetardLog = New UserObject("IAT Ignition Retard (" & Chr(176) & ")", UserObject.UserObjectType.LogParam, False)
+        IATIgnRetardLog.Add(IATCorr)
 
-        param33536 = New UserObject("Vehicle Speed (mph)", UserObject.UserObjectType.LogParam, False)
-        param33536.Add(VehicleSpeed)
+        VehicleSpeedLog = New UserObject("Vehicle Speed (mph)", UserObject.UserObjectType.LogParam, False)
+        VehicleSpeedLog.Add(VehicleSpeed)
 
         ECT = New UserObject("Coolant Temp (" & Chr(176) & "C)", UserObject.UserObjectType.LogParam, False)
         ECT.Add(CoolantTemp)
@@ -739,20 +739,20 @@ Public Class Subaru926
         CoolantLUT = New UserObject("Coolant Temp (LUT)", UserObject.UserObjectType.LogParam, False)
         CoolantLUT.Add(CoolantTempForTables)
 
-        param33541 = New UserObject("Engine Speed (25 rpm step)", UserObject.UserObjectType.LogParam, False)
-        param33541.Add(EngSpeed)
+        EngSpeedLog = New UserObject("Engine Speed (25 rpm step)", UserObject.UserObjectType.LogParam, False)
+        EngSpeedLog.Add(EngSpeed)
 
-        param33538 = New UserObject("Engine Speed (50 rpm step)", UserObject.UserObjectType.LogParam, False)
-        param33538.Add(EngSpeed50)
+        EngSpeed50Log = New UserObject("Engine Speed (50 rpm step)", UserObject.UserObjectType.LogParam, False)
+        EngSpeed50Log.Add(EngSpeed50)
 
-        param33900 = New UserObject("Max Lambda", UserObject.UserObjectType.LogParam, False)
-        param33900.Add(MaxLambda)
+        MaxLambdaLog = New UserObject("Max Lambda", UserObject.UserObjectType.LogParam, False)
+        MaxLambdaLog.Add(MaxLambda)
 
-        param33903 = New UserObject("Min Lambda", UserObject.UserObjectType.LogParam, False)
-        param33903.Add(MinLambda)
+        MinLambdaLog = New UserObject("Min Lambda", UserObject.UserObjectType.LogParam, False)
+        MinLambdaLog.Add(MinLambda)
 
-        param33909 = New UserObject("Coarse Fuel", UserObject.UserObjectType.LogParam, False)
-        param33909.Add(CoarseFuelTrim)
+        CoarseFuel = New UserObject("Coarse Fuel", UserObject.UserObjectType.LogParam, False)
+        CoarseFuel.Add(CoarseFuelTrim)
 
         BaroPressure = New UserObject("Barometric Pressure (Bar)", UserObject.UserObjectType.LogParam, False)
         BaroPressure.Add(BaroPress)
@@ -763,45 +763,45 @@ Public Class Subaru926
         InCylinderPress = New UserObject("Manifold Pressure (Bar)", UserObject.UserObjectType.LogParam, False)
         InCylinderPress.Add(ManifoldPress)
 
-        param33417 = New UserObject("IAM Search Step", UserObject.UserObjectType.LogParam, False)
-        param33417.Add(IAMSearchStep)
+        IAMSearchStepLog = New UserObject("IAM Search Step", UserObject.UserObjectType.LogParam, False)
+        IAMSearchStepLog.Add(IAMSearchStep)
 
         IAM = New UserObject("IAM", UserObject.UserObjectType.LogParam, False)
         IAM.Add(LoggedIgnAdvMultiplier)
 
-        param33434 = New UserObject("Battery Voltage (V)", UserObject.UserObjectType.LogParam, False)
-        param33434.Add(BatteryVoltage)
+        BatteryVoltageLog = New UserObject("Battery Voltage (V)", UserObject.UserObjectType.LogParam, False)
+        BatteryVoltageLog.Add(BatteryVoltage)
 
         KnockCount = New UserObject("Cyclical Knock Count", UserObject.UserObjectType.LogParam, False)
         KnockCount.Add(KnockEventCount)
 
         Dim DataLogger As New TreeObject("Data Logger")
-        DataLogger.Add(param33541)
-        DataLogger.Add(param33538)
+        DataLogger.Add(EngSpeedLog)
+        DataLogger.Add(EngSpeed50Log)
         DataLogger.Add(LoadVal)
         DataLogger.Add(PercentThrottlePosition)
         DataLogger.Add(InCylinderPress)
-        DataLogger.Add(param33689)
-        DataLogger.Add(param33889)
-        DataLogger.Add(param33890a)
+        DataLogger.Add(WastegateDutyLog)
+        DataLogger.Add(IntakeAirTemp)
+        DataLogger.Add(IATIgnRetardLog)
         DataLogger.Add(IgnitionTiming)
-        DataLogger.Add(param33091)
+        DataLogger.Add(MAFSignal)
         DataLogger.Add(ThrottleRate)
         DataLogger.Add(CurrentAFR)
-        DataLogger.Add(param33883)
-        DataLogger.Add(param33109)
-        DataLogger.Add(param33112)
-        DataLogger.Add(param33114)
-        DataLogger.Add(param33118)
-        DataLogger.Add(param33536)
+        DataLogger.Add(TempCorrection)
+        DataLogger.Add(LambdaSignal)
+        DataLogger.Add(AvgCLFuelCorrection)
+        DataLogger.Add(FineFuelCorrection)
+        DataLogger.Add(FineIgnCorrection)
+        DataLogger.Add(VehicleSpeedLog)
         DataLogger.Add(ECT)
         DataLogger.Add(CoolantLUT)
-        DataLogger.Add(param33900)
-        DataLogger.Add(param33903)
-        DataLogger.Add(param33909)
+        DataLogger.Add(MaxLambdaLog)
+        DataLogger.Add(MinLambdaLog)
+        DataLogger.Add(CoarseFuel)
         DataLogger.Add(BaroPressure)
         DataLogger.Add(BaroPressLUT)
-        DataLogger.Add(param33417)
+        DataLogger.Add(IAMSearchStepLog)
         DataLogger.Add(IAM)
         DataLogger.Add(KnockCount)
 
