@@ -187,7 +187,7 @@ Public Class Subaru926
         Dim CoarseFuel As UserObject
         Dim BaroPressure As UserObject
         Dim BaroPressLUT As UserObject
-        Dim InCylinderPress As UserObject
+        Dim ManifoldPressure As UserObject
         Dim IAMSearchStepLog As UserObject
         Dim IAM As UserObject
         Dim BatteryVoltageLog As UserObject
@@ -760,8 +760,8 @@ Public Class Subaru926
         BaroPressLUT = New UserObject("Barometric Pressure (LUT)", UserObject.UserObjectType.LogParam, False)
         BaroPressLUT.Add(BaroPressForTables)
 
-        InCylinderPress = New UserObject("Manifold Pressure (Bar)", UserObject.UserObjectType.LogParam, False)
-        InCylinderPress.Add(ManifoldPress)
+        ManifoldPressure = New UserObject("Manifold Pressure (Bar)", UserObject.UserObjectType.LogParam, False)
+        ManifoldPressure.Add(ManifoldPress)
 
         IAMSearchStepLog = New UserObject("IAM Search Step", UserObject.UserObjectType.LogParam, False)
         IAMSearchStepLog.Add(IAMSearchStep)
@@ -780,7 +780,7 @@ Public Class Subaru926
         DataLogger.Add(EngSpeed50Log)
         DataLogger.Add(LoadVal)
         DataLogger.Add(PercentThrottlePosition)
-        DataLogger.Add(InCylinderPress)
+        DataLogger.Add(ManifoldPressure)
         DataLogger.Add(WastegateDutyLog)
         DataLogger.Add(IntakeAirTemp)
         DataLogger.Add(IATIgnRetardLog)
