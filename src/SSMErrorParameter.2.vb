@@ -194,26 +194,26 @@ Public Class CreateSSMUserObject9798
             ' All eight positions map to the same code, &H35 (53 in the decimal numbering used by
             ' the other entries), so any set position in this byte reports the one immobiliser
             ' fault.
-            myParamLiveImob_WRX.AddErrorField(0, CInt(&H35), "Immobiliser System")
-            myParamLiveImob_WRX.AddErrorField(1, CInt(&H35), "Immobiliser System")
-            myParamLiveImob_WRX.AddErrorField(2, CInt(&H35), "Immobiliser System")
-            myParamLiveImob_WRX.AddErrorField(3, CInt(&H35), "Immobiliser System")
-            myParamLiveImob_WRX.AddErrorField(4, CInt(&H35), "Immobiliser System")
-            myParamLiveImob_WRX.AddErrorField(5, CInt(&H35), "Immobiliser System")
-            myParamLiveImob_WRX.AddErrorField(6, CInt(&H35), "Immobiliser System")
-            myParamLiveImob_WRX.AddErrorField(7, CInt(&H35), "Immobiliser System")
+            myParamLiveImob_WRX.AddErrorField(0, &H35, "Immobiliser System")
+            myParamLiveImob_WRX.AddErrorField(1, &H35, "Immobiliser System")
+            myParamLiveImob_WRX.AddErrorField(2, &H35, "Immobiliser System")
+            myParamLiveImob_WRX.AddErrorField(3, &H35, "Immobiliser System")
+            myParamLiveImob_WRX.AddErrorField(4, &H35, "Immobiliser System")
+            myParamLiveImob_WRX.AddErrorField(5, &H35, "Immobiliser System")
+            myParamLiveImob_WRX.AddErrorField(6, &H35, "Immobiliser System")
+            myParamLiveImob_WRX.AddErrorField(7, &H35, "Immobiliser System")
 
             'Add the historic imobiliser error
             Dim myParamHistoricImob_WRX As New SSMErrorParameter(3545, "DD9 Errors", "F0", SSMErrorParameter.SSMErrorPersistence.ErrorBitHistoric)
             ' Same eight-position mapping as the live 0x930 entry, here at 3545 = 0xDD9.
-            myParamHistoricImob_WRX.AddErrorField(0, CInt(&H35), "Immobiliser System")
-            myParamHistoricImob_WRX.AddErrorField(1, CInt(&H35), "Immobiliser System")
-            myParamHistoricImob_WRX.AddErrorField(2, CInt(&H35), "Immobiliser System")
-            myParamHistoricImob_WRX.AddErrorField(3, CInt(&H35), "Immobiliser System")
-            myParamHistoricImob_WRX.AddErrorField(4, CInt(&H35), "Immobiliser System")
-            myParamHistoricImob_WRX.AddErrorField(5, CInt(&H35), "Immobiliser System")
-            myParamHistoricImob_WRX.AddErrorField(6, CInt(&H35), "Immobiliser System")
-            myParamHistoricImob_WRX.AddErrorField(7, CInt(&H35), "Immobiliser System")
+            myParamHistoricImob_WRX.AddErrorField(0, &H35, "Immobiliser System")
+            myParamHistoricImob_WRX.AddErrorField(1, &H35, "Immobiliser System")
+            myParamHistoricImob_WRX.AddErrorField(2, &H35, "Immobiliser System")
+            myParamHistoricImob_WRX.AddErrorField(3, &H35, "Immobiliser System")
+            myParamHistoricImob_WRX.AddErrorField(4, &H35, "Immobiliser System")
+            myParamHistoricImob_WRX.AddErrorField(5, &H35, "Immobiliser System")
+            myParamHistoricImob_WRX.AddErrorField(6, &H35, "Immobiliser System")
+            myParamHistoricImob_WRX.AddErrorField(7, &H35, "Immobiliser System")
 
             'Since we assume that the Subaru Impreza uses a DA5/6 type ECU but with a different emissions system, we will assume that code 0x35 is an immobiliser error
             'JUST THE IMPREZA because we cant check anything else like the rest of 0x90 series cars
