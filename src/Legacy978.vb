@@ -26,12 +26,12 @@ Public Class Legacy978
 #End Region
 
 #Region "  Parameter Initialisation L94  "
-    Dim iODRpm As New Parameter("0f02", "Inj Open Time (ms)", Parameter.ECUDataType.ECUSingle, New Single() {0.256, 0, 0}, 1, 1, "F0", Nothing)
-    Dim iOLRpm As New Parameter("0f03", "Inj Opening Lag (ms)", Parameter.ECUDataType.ECUSingle, New Single() {0.256, 0, 0}, 1, 1, "F0", Nothing)
+    Dim InjOpenTime As New Parameter("0f02", "Inj Open Time (ms)", Parameter.ECUDataType.ECUSingle, New Single() {0.256, 0, 0}, 1, 1, "F0", Nothing)
+    Dim InjOpenLag As New Parameter("0f03", "Inj Opening Lag (ms)", Parameter.ECUDataType.ECUSingle, New Single() {0.256, 0, 0}, 1, 1, "F0", Nothing)
 
     ' EngLoad is the axis source for all load axes and for TwinPrimTimerLoad.
     Dim EngLoad As New Parameter("0f05", "Engine Load", Parameter.ECUDataType.ECUSingle, New Single() {0.5, 0, 0}, 1, 1, "F1", Nothing)
-    Dim iOD1Rpm As New Parameter("0f06", "Inj 1 Open Time (ms)", Parameter.ECUDataType.ECUSingle, New Single() {0.256, 0, 0}, 1, 1, "F0", Nothing)
+    Dim Inj1OpenTime As New Parameter("0f06", "Inj 1 Open Time (ms)", Parameter.ECUDataType.ECUSingle, New Single() {0.256, 0, 0}, 1, 1, "F0", Nothing)
     ' 4.0 / 204.8 = 0.01953125, which is 5/256. Lambda, LambdaMax and LambdaMin use the same
     ' quotient.
     Dim MafV As New Parameter("0f07", "MAF Signal (V)", Parameter.ECUDataType.ECUSingle, New Single() {4.0 / 204.8, 0, 0}, 1, 1, "F2", Nothing)
@@ -758,13 +758,13 @@ Public Class Legacy978
     tableLoggerObject.Add(logUserObject)
 
     Dim logInjOpenTime As New UserObject("Injector Opening Time (ms)", UserObject.UserObjectType.LogParam, False)
-    logInjOpenTime.Add(iODRpm)
+    logInjOpenTime.Add(InjOpenTime)
     Dim logInjOpenLag As New UserObject("Injector Opening Lag (ms)", UserObject.UserObjectType.LogParam, False)
-    logInjOpenLag.Add(iOLRpm)
+    logInjOpenLag.Add(InjOpenLag)
     Dim logEngLoad As New UserObject("Engine Load", UserObject.UserObjectType.LogParam, False)
     logEngLoad.Add(EngLoad)
     Dim logInj1OpenTime As New UserObject("Injector 1 Opening Time (ms)", UserObject.UserObjectType.LogParam, False)
-    logInj1OpenTime.Add(iOD1Rpm)
+    logInj1OpenTime.Add(Inj1OpenTime)
     Dim logMafSignal As New UserObject("MAF Signal", UserObject.UserObjectType.LogParam, False)
     logMafSignal.Add(MafV)
     Dim logMafMeasure As New UserObject("MAF Measure", UserObject.UserObjectType.LogParam, False)
