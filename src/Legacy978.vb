@@ -753,9 +753,9 @@ Public Class Legacy978
 
     ' There are 128 ECUSigned entries at 4080. It is the only LogParam here that holds a table
     ' rather than a single channel.
-    Dim logUserObject As New Parameter("4080", "SSM Log Table", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 128, 1, "F0", Nothing)
+    Dim SSMLogTable As New Parameter("4080", "SSM Log Table", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 128, 1, "F0", Nothing)
     Dim tableLoggerObject As New UserObject("Table Logger", UserObject.UserObjectType.LogParam, False)
-    tableLoggerObject.Add(logUserObject)
+    tableLoggerObject.Add(SSMLogTable)
 
     Dim logInjOpenTime As New UserObject("Injector Opening Time (ms)", UserObject.UserObjectType.LogParam, False)
     logInjOpenTime.Add(InjOpenTime)
