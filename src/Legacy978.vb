@@ -472,8 +472,8 @@ Public Class Legacy978
     With ewgdcMaxPress
         .Add(MaxEvDutySF)
     End With
-    Dim WGdutyRpm As New UserObject("Throttle Check 2 vs. RPM", UserObject.UserObjectType.TwoDArray, False)
-    With WGdutyRpm
+    Dim ThrotCheck2Col As New UserObject("Throttle Check 2 vs. RPM", UserObject.UserObjectType.TwoDArray, False)
+    With ThrotCheck2Col
         .Add(ThrotCheck2)
     End With
     Dim ThrotCheck3Col As New UserObject("Throttle Check 3 vs. RPM", UserObject.UserObjectType.TwoDArray, False)
