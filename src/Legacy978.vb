@@ -93,7 +93,7 @@ Public Class Legacy978
     Dim ResetOnMapSwitch As New Parameter("4003", "Reset On Map Switch", Parameter.ECUDataType.ECUSingle, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
     Dim MapSwitchEnabled As New Parameter("4004", "Map Switch Enable", Parameter.ECUDataType.ECUSingle, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
     Dim maxboost As New Parameter("148E", "Maximum Required Boost", Parameter.ECUDataType.ECUSingle, New Single() {1.0, 0, 0}, 1, 1, "F0", Nothing)
-    ' 256/262144 = 1/1024, about 0.000977 per count. Thres1 and Thres2 are ECUSigned and sit two
+    ' 256/262144 = 1/1024, about 0.000977 per count. Thres1 and Thres2 are ECUDouble and sit two
     ' addresses apart, at 4006 and 4008.
     Dim MapSwitchThres1 As New Parameter("4006", "Map Switch Thres 1", Parameter.ECUDataType.ECUDouble, New Single() {256.0 / 262144.0, 0, 0}, 1, 1, "F2", Nothing)
     Dim MapSwitchThres2 As New Parameter("4008", "Map Switch Thres 2", Parameter.ECUDataType.ECUDouble, New Single() {256.0 / 262144.0, 0, 0}, 1, 1, "F2", Nothing)
@@ -135,7 +135,7 @@ Public Class Legacy978
     Dim SpeedLimit2 As New Parameter("16c8", "Speed Limit 2 in MPH", Parameter.ECUDataType.ECUSingle, New Single() {1.243, 0, 0}, 1, 1, "F0", Nothing)
     Dim SpeedLimit3 As New Parameter("16c9", "Speed Limit 3 in MPH", Parameter.ECUDataType.ECUSingle, New Single() {1.243, 0, 0}, 1, 1, "F0", Nothing)
 
-    ' There are 64 ECUSigned entries at 1080. At two addresses per signed cell, the curve fills
+    ' There are 64 ECUDouble entries at 1080. At two addresses per cell, the curve fills
     ' 1080..10FF and ends where fuel_map_rpm begins at 1100.
     Dim MafCurve As New Parameter("1080", "MAF Curve (MAF Voltage)", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 1, 64, "F0", MafV)
 
@@ -221,7 +221,7 @@ Public Class Legacy978
     Dim fuel_map_rpm As New Parameter("1100", "Engine Speed (RPM)(Fuel)", Parameter.ECUDataType.ECUSingle, New Single() {50.0, 0, 0}, 16, 1, "F0", EngRpm)
     Dim fuel_map_load As New Parameter("1110", "Engine Load ()(Fuel)", Parameter.ECUDataType.ECUSingle, New Single() {1.0, 0, 0}, 1, 16, "F0", EngLoad)
 
-    ' There are 64 two-address signed cells at 0de0, so the table fills 0de0..0e5f. LearnedFineIgn
+    ' There are 64 two-address cells at 0de0, so the table fills 0de0..0e5f. LearnedFineIgn
     ' starts at 0e60, directly after it. The scale is 100/32768, about 0.00305 per count.
     Dim fuel_trim_map As New Parameter("0de0", "Fuelling Trim (AFR)", Parameter.ECUDataType.ECUDouble, New Single() {100.0 / 32768.0, 0, 0}, 8, 8, "F1", Nothing)
     Dim fuel_trim_map_rpm As New Parameter("1680", "Engine Speed (RPM)(Trim)", Parameter.ECUDataType.ECUSingle, New Single() {50.0, 0, 0}, 8, 1, "F0", EngRpm)
@@ -269,7 +269,7 @@ Public Class Legacy978
     Dim EvDutyRpm As New Parameter("2AC0", "Engine Speed (RPM)(Duty)", Parameter.ECUDataType.ECUSingle, New Single() {50.0, 0, 0}, 8, 1, "F0", Nothing)
     Dim EvDutyTP As New Parameter("2AC8", "Throttle (%)(Duty)", Parameter.ECUDataType.ECUSingle, New Single() {0.3922, 0, 0}, 1, 8, "F0", Nothing)
 
-    ' This table starts at 0e60, directly after fuel_trim_map. The ECUSignedDegrees type is used
+    ' This table starts at 0e60, directly after fuel_trim_map. The ECUSignedSingle type is used
     ' only here.
     Dim LearnedFineIgn As New Parameter("0e60", "Learned Fine Ignition displayed in degrees", Parameter.ECUDataType.ECUSignedSingle, New Single() {0.25, 0, 0}, 8, 8, "F2", Nothing)
     Dim KSEngineSpeedAxis As New Parameter("1700", "Knock Engine Speed Axis for Advance in RPM", Parameter.ECUDataType.ECUSingle, New Single() {50.0, 0, 0}, 8, 1, "F0", EngRpm)
@@ -751,7 +751,7 @@ Public Class Legacy978
         .Add(MapSwitchThresTPCol)
     End With
 
-    ' There are 128 ECUSigned entries at 4080. It is the only LogParam here that holds a table
+    ' There are 128 ECUDouble entries at 4080. It is the only LogParam here that holds a table
     ' rather than a single channel.
     Dim SSMLogTable As New Parameter("4080", "SSM Log Table", Parameter.ECUDataType.ECUDouble, New Single() {1.0, 0, 0}, 128, 1, "F0", Nothing)
     Dim tableLoggerObject As New UserObject("Table Logger", UserObject.UserObjectType.LogParam, False)

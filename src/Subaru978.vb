@@ -88,12 +88,12 @@ Public Class Subaru978
         Dim ResetOnMapSwitch As New Parameter("4003", "Reset On Map Switch", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
         Dim MapSwitchEnable As New Parameter("4004", "Map Switch Enable", Parameter.ECUDataType.ECUSingle, converter, 1, 1, Nothing)
         Dim BoostCeilingParam As Parameter = New MaxBoostParameter("4005", Parameter.ECUDataType.ECUSingle, New LinearConversion(0.0425, -1, 0, "F2"))
-        ' ECUInteger addresses in this file step by 2 (4006 and 4008, 401c to 4026, 2BA4 to 2BAA,
+        ' ECUDouble addresses in this file step by 2 (4006 and 4008, 401c to 4026, 2BA4 to 2BAA,
         ' 1502 and 1504), while ECUSingle addresses step by 1. A new entry at 4007, for example,
         ' would fall inside IgnOnTP1's second byte.
         Dim IgnOnTP1 As New Parameter("4006", "Ign On Throttle Position 1", Parameter.ECUDataType.ECUDouble, New Single() {0.0009775171F, 0, 0}, 1, 1, "F1", Nothing)
         Dim IgnOnTP2 As New Parameter("4008", "Ign On Throttle Position 2", Parameter.ECUDataType.ECUDouble, New Single() {0.0009775171F, 0, 0}, 1, 1, "F1", Nothing)
-        ' 0.003921569 is 1/255 here, while the two ECUInteger throttle positions above use 1/1023.
+        ' 0.003921569 is 1/255 here, while the two ECUDouble throttle positions above use 1/1023.
         ' Raw 255 and raw 1023 respectively both read 1.0.
         Dim IgnOffTP As New Parameter("400a", "Ign Off Throttle Position", Parameter.ECUDataType.ECUSingle, New Single() {0.003921569F, 0, 0}, 1, 1, "F2", Nothing)
         ' 0.0019607844 is 0.5/255, so raw 255 reads 0.5.
@@ -159,7 +159,7 @@ Public Class Subaru978
         Dim BurstUnderBoostGains As New Parameter("2b58", "Burst Under Boost Gains", Parameter.ECUDataType.ECUSingle, New Single() {0.3922F, 0, 0}, 4, 1, "F1", Nothing)
         Dim ContOverBoostGains As New Parameter("2b54", "Continuous Over Boost Gains", Parameter.ECUDataType.ECUSingle, New Single() {0.3922F, 0, 0}, 4, 1, "F1", Nothing)
         Dim BurstOverBoostGains As New Parameter("2b5c", "Burst Over Boost Gains", Parameter.ECUDataType.ECUSingle, New Single() {0.3922F, 0, 0}, 4, 1, "F1", Nothing)
-        ' 64 ECUInteger cells at two bytes each take 0x1080 to 0x10FF, ending just before
+        ' 64 ECUDouble cells at two bytes each take 0x1080 to 0x10FF, ending just before
         ' FuelEngSpeedAxis at 0x1100. A longer curve would run into the fuel axes.
         Dim MAFCurve As New Parameter("1080", "MAF Curve (MAF Voltage)", Parameter.ECUDataType.ECUDouble, converter, 1, 64, MAFSig)
         ' The 16 cells step by 12.5 RPM, so raw 80 is 1000 RPM.
@@ -181,7 +181,7 @@ Public Class Subaru978
         ' Speed axes are declared 16 by 1 and load axes 1 by 16, matching the two dimensions of
         ' their 16 by 16 map. The 8 by 8 maps pair 8 by 1 and 1 by 8 axes the same way.
         Dim FuelLoadAxis As New Parameter("1110", "Engine Load ()(Fuel)", Parameter.ECUDataType.ECUSingle, New Single() {1, 0, 0}, 1, 16, "F0", EngineLoad)
-        ' 8 by 8 ECUInteger cells at two bytes each take 0x0E00 to 0x0E7F, so KnockRetard can
+        ' 8 by 8 ECUDouble cells at two bytes each take 0x0E00 to 0x0E7F, so KnockRetard can
         ' start at 0x0E80. 3.0517578E-05 is 1/32768, the same step as InjectorScaleParam and
         ' PerMapFuelScaleParam.
         Dim FuellingTrim As New Parameter("0e00", "Fuelling Trim (AFR)", Parameter.ECUDataType.ECUDouble, New Single() {3.0517578E-05F, 0, 0}, 8, 8, "F2", Nothing)
@@ -583,7 +583,7 @@ Public Class Subaru978
         ' ###########################################################################
 
         Dim SSMLogTable As New Parameter("4080", "SSM Log Table", Parameter.ECUDataType.ECUDouble, New Single() {1, 0, 0}, 128, 1, "F0", Nothing)
-        ' 128 ECUInteger entries start at 4080. At two bytes each they run to 0x417F.
+        ' 128 ECUDouble entries start at 4080. At two bytes each they run to 0x417F.
         Dim TableLogger As New UserObject("Table Logger", UserObject.UserObjectType.LogParam, False)
         TableLogger.Add(SSMLogTable)
 
