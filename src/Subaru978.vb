@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 ''' <summary>
-''' Holds the full table, setting and logger catalogue for this ECU. All of it is built inside g.
+''' Holds the full table, setting and logger catalogue for this ECU. All of it is built inside Create_Subaru978_Definition.
 ''' </summary>
 Public Class Subaru978
 
