@@ -24,7 +24,7 @@ Public Class ELRALIXProtocoli92
         ' Low byte and high byte of a 16-bit address, e.g. &H1234 gives &H12 and &H34; the Mod 256
         ' keeps the high part within Byte range.
         Dim HighByte As Integer = (ActualAddress - (ActualAddress Mod 256)) / 256 Mod 256
-        Dim ReadAddress As Byte = ActualAddress Mod 256
+        Dim LowAddress As Byte = ActualAddress Mod 256
         Dim HighAddress As Byte = HighByte
         ' Addresses below &HF000 use the direct &H78 read; all higher ones need the special mode
         ' plus an address latch.
@@ -33,9 +33,9 @@ Public Class ELRALIXProtocoli92
             ' XX rAQ HH LL
             Dim TempTransaction As New SerialTransaction
             TempTransaction.SetParameters( _
-                {&H78, HighAddress, ReadAddress, 0}, _
+                {&H78, HighAddress, LowAddress, 0}, _
                 {-1, -1, ActualAddress}, _
-                {HighAddress, ReadAddress, 0}, _
+                {HighAddress, LowAddress, 0}, _
                 2, 500)
             CommsTransList.AddTransaction(TempTransaction)
         Else
@@ -78,13 +78,13 @@ Public Class ELRALIXProtocoli92
         ' There is no Mod 256 here, so the address must stay below &H10000 or the Byte assignment
         ' raises an OverflowException.
         Dim HighByte As Integer = (ActualAddress - (ActualAddress Mod 256)) / 256
-        Dim ReadAddress As Byte = ActualAddress Mod 256
+        Dim LowAddress As Byte = ActualAddress Mod 256
         Dim HighAddress As Byte = HighByte
         Dim NewTransaction As New SerialTransaction
         NewTransaction.SetParameters( _
-             {&H78, HighAddress, ReadAddress, 0}, _
+             {&H78, HighAddress, LowAddress, 0}, _
              {-1, -1, ActualAddress}, _
-             {HighAddress, ReadAddress, 0}, _
+             {HighAddress, LowAddress, 0}, _
              2, 500)
         NewTransaction.SetSyncRules(3)
         NewTransaction.SetDataLogFlag(True)
@@ -102,36 +102,36 @@ Public Class ELRALIXProtocoli92
         If ActualAddress >= 0 And ActualAddress <= &H14FF Then
             'Switch to PPR mode
             If CommsTransList.GetNextState <> 2 Then
-                Dim TempTransaction2 As New SerialTransaction
-                TempTransaction2.SetParameters( _
+                Dim TempTransaction As New SerialTransaction
+                TempTransaction.SetParameters( _
                      {&H78, &H80, &H81, 0}, _
                      {-1, -1, -2}, _
                      {&H80, &H81, 0}, _
                      2, 500)
-                CommsTransList.AddTransaction(TempTransaction2)
+                CommsTransList.AddTransaction(TempTransaction)
             End If
             'Write Data using RAM mapper
             ' XX wAQ HH LL
             'Write High Byte
-            Dim ReadAddress As Integer = ActualAddress Mod 256
-            Dim HighByte As Integer = (ActualAddress - ReadAddress) / 256
+            Dim LowByte As Integer = ActualAddress Mod 256
+            Dim HighByte As Integer = (ActualAddress - LowByte) / 256
             Dim HighAddress As Byte = HighByte
-            Dim ReadAddress2 As Byte = ReadAddress
+            Dim LowAddress As Byte = LowByte
             Dim NewTransaction As New SerialTransaction
             NewTransaction.SetParameters( _
-                 {&HAA, HighAddress, ReadAddress2, ReadCommand.DataValue}, _
+                 {&HAA, HighAddress, LowAddress, ReadCommand.DataValue}, _
                  {-1, -1, ActualAddress}, _
-                 {HighAddress, ReadAddress2, 1}, _
+                 {HighAddress, LowAddress, 1}, _
                  2, 500)
             'If Sync is needed go back into ROM mode
             If CommsTransList.CheckSyncCompatibility(NewTransaction) = False Then
-                Dim TempTransaction2 As New SerialTransaction
-                TempTransaction2.SetParameters( _
+                Dim TempTransaction As New SerialTransaction
+                TempTransaction.SetParameters( _
                      {&H78, &H82, &H83, 0}, _
                      {-1, -1, -2}, _
                      {&H82, &H83, 0}, _
                      2, 500)
-                CommsTransList.AddTransaction(TempTransaction2)
+                CommsTransList.AddTransaction(TempTransaction)
             End If
 
             CommsTransList.AddTransaction(NewTransaction)
@@ -161,8 +161,8 @@ Public Class ELRALIXProtocoli92
     Public Overrides Sub DoMultiByteWrite(ByRef ReadCommand As System.Collections.Generic.List(Of MELTADOR.MemoryCommand))
 
         ' Each byte is written separately, so each one may queue its own mode entry and latch.
-        For Each Item7 As MemoryCommand In ReadCommand
-            DoSingleByteWrite(Item7)
+        For Each Command As MemoryCommand In ReadCommand
+            DoSingleByteWrite(Command)
         Next
     End Sub
     Public Overrides Sub DoMultiByteRead(ByRef ReadCommand As System.Collections.Generic.List(Of MELTADOR.MemoryCommand))
@@ -170,10 +170,10 @@ Public Class ELRALIXProtocoli92
         ' First throws on an empty list.
         Dim StartingPoint = ReadCommand.First.Address
         Dim MatchCounter As Integer = 0
-        For Each Item7 As MemoryCommand In ReadCommand
+        For Each Command As MemoryCommand In ReadCommand
             ' Only addresses above the first one and inside 1 to 65535 count. More than three of
             ' them make the block read worthwhile.
-            If Item7.Address > StartingPoint And Item7.Address > 0 And Item7.Address < 65536 Then
+            If Command.Address > StartingPoint And Command.Address > 0 And Command.Address < 65536 Then
                 MatchCounter += 1
             End If
         Next
@@ -192,36 +192,36 @@ Public Class ELRALIXProtocoli92
             ReDim Preserve CMDHeaderRead(44)
             ReDim Preserve CMDDataWrite(44)
 
-            For I7 As Integer = 0 To 14
-                CMDHeaderRead((I7 * 3)) = -1
-                CMDHeaderRead((I7 * 3) + 1) = StartingPoint + (I7 * 2)
-                CMDHeaderRead((I7 * 3) + 2) = StartingPoint + (I7 * 2) + 1
-                CMDDataWrite(I7 * 3) = &H74
-                CMDDataWrite((I7 * 3) + 1) = &H0
-                CMDDataWrite((I7 * 3) + 2) = &H0
+            For i As Integer = 0 To 14
+                CMDHeaderRead((i * 3)) = -1
+                CMDHeaderRead((i * 3) + 1) = StartingPoint + (i * 2)
+                CMDHeaderRead((i * 3) + 2) = StartingPoint + (i * 2) + 1
+                CMDDataWrite(i * 3) = &H74
+                CMDDataWrite((i * 3) + 1) = &H0
+                CMDDataWrite((i * 3) + 2) = &H0
             Next
 
-            Dim ReadAddress9 As Integer = StartingPoint Mod 256
-            Dim HighByte9 As Integer = (StartingPoint - ReadAddress9) / 256
-            Dim LowAddressByte9 As Byte = ReadAddress9
-            Dim HighAddressByte9 As Byte = HighByte9
-            Dim NewTransaction9 As New SerialTransaction
-            NewTransaction9.SetParameters( _
-                 {&HA5, 10, LowAddressByte9, HighAddressByte9}, _
+            Dim LowByte As Integer = StartingPoint Mod 256
+            Dim HighByte As Integer = (StartingPoint - LowByte) / 256
+            Dim LowAddressByte As Byte = LowByte
+            Dim HighAddressByte As Byte = HighByte
+            Dim NewTransaction As New SerialTransaction
+            NewTransaction.SetParameters( _
+                 {&HA5, 10, LowAddressByte, HighAddressByte}, _
                  CMDHeaderRead, _
                  CMDDataWrite, _
                  3, 1000, True)
-            CommsTransList.AddTransaction(NewTransaction9)
-            For Each Item7 As MemoryCommand In ReadCommand
+            CommsTransList.AddTransaction(NewTransaction)
+            For Each Command As MemoryCommand In ReadCommand
                 ' Anything outside the 30-byte window, including addresses below a clamped start,
                 ' falls back to single reads.
-                If Item7.Address < StartingPoint Or Item7.Address >= StartingPoint + (30) Or Item7.Address >= 65536 Then
-                    DoSingleByteRead(Item7)
+                If Command.Address < StartingPoint Or Command.Address >= StartingPoint + (30) Or Command.Address >= 65536 Then
+                    DoSingleByteRead(Command)
                 End If
             Next
         Else
-            For Each Item7 As MemoryCommand In ReadCommand
-                DoSingleByteRead(Item7)
+            For Each Command As MemoryCommand In ReadCommand
+                DoSingleByteRead(Command)
             Next
         End If
 
@@ -230,10 +230,10 @@ Public Class ELRALIXProtocoli92
         ' No pause is queued while the current state is already 1.
         If CommsTransList.GetCurrentState <> 1 Then
 
-            Dim TempTransaction2 As New SerialTransaction
-            TempTransaction2.SetParameters({&H12}, {}, {}, 1, 1000, False, 500)
-            TempTransaction2.SetSyncRules(3)
-            CommsTransList.AddTransaction(TempTransaction2)
+            Dim TempTransaction As New SerialTransaction
+            TempTransaction.SetParameters({&H12}, {}, {}, 1, 1000, False, 500)
+            TempTransaction.SetSyncRules(3)
+            CommsTransList.AddTransaction(TempTransaction)
         End If
     End Sub
     Private Sub GetELRALIXModeGoing()
@@ -252,23 +252,23 @@ Public Class ELRALIXProtocoli92
     Private Function ELRALIXModeAddressLatch(ByVal AddressLatch As Integer) As Boolean
         '0xA5 0x04 0x67
 
-        Dim ReadAddress As Integer = AddressLatch Mod 256
-        Dim HighByte As Integer = ((AddressLatch - ReadAddress) / 256) Mod 256
+        Dim LowByte As Integer = AddressLatch Mod 256
+        Dim HighByte As Integer = ((AddressLatch - LowByte) / 256) Mod 256
         Dim HighAddressByte As Boolean
         Dim LowAddressByte As Byte
         ' For example, &H1235 latches &H34 and returns True, while &H1234 latches &H34 and returns
         ' False.
-        If ReadAddress Mod 2 = 0 Then
+        If LowByte Mod 2 = 0 Then
             HighAddressByte = False
-            LowAddressByte = ReadAddress
+            LowAddressByte = LowByte
         Else
             HighAddressByte = True
-            LowAddressByte = ReadAddress - 1
+            LowAddressByte = LowByte - 1
         End If
-        Dim HighAddressByte2 As Byte = HighByte
+        Dim HighAddress As Byte = HighByte
         Dim NewTransaction As New SerialTransaction
         NewTransaction.SetParameters( _
-             {&HA5, 0, LowAddressByte, HighAddressByte2}, _
+             {&HA5, 0, LowAddressByte, HighAddress}, _
              {-1, -1, -1}, _
              {&HA9, &H11, LowAddressByte}, _
              3, 500, True)
