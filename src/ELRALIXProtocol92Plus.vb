@@ -116,36 +116,34 @@ Public Class ELRALIXProtocol92Plus
 
 
         Dim NewTrans As New SerialTransaction
+        Dim Length As Integer
         Dim StartPoint As Integer
-        Dim EndPoint As Integer
         Dim TXAddress() As Integer
         Dim TXByte() As Byte
         Dim i As Integer
 
 
-        ' The names are crossed: EndPoint holds the table start point and StartPoint holds the
-        ' current length.
-        EndPoint = ECUHardware.DataLog.LogTable.GetCurrentStartPoint
-        StartPoint = ECUHardware.DataLog.LogTable.GetCurrentLength
+        StartPoint = ECUHardware.DataLog.LogTable.GetCurrentStartPoint
+        Length = ECUHardware.DataLog.LogTable.GetCurrentLength
 
-        ' Two header entries, then one slot tagged -501 - EndPoint, e.g. start point 5 gives -506,
-        ' then -500 slots, for StartPoint data slots in all.
-        TXAddress = New Integer() {-1, -1, -501 - EndPoint}
-        Array.Resize(TXAddress, StartPoint + 2)
+        ' Two header entries, then one slot tagged -501 - StartPoint, e.g. start point 5 gives
+        ' -506, then -500 slots, for Length data slots in all.
+        TXAddress = New Integer() {-1, -1, -501 - StartPoint}
+        Array.Resize(TXAddress, Length + 2)
 
         ' The length must be 1 to 255, or the Byte conversions here and in the command overflow.
         ' Length 8 gives arrays of 10 entries and sends 7 as the zero-indexed count.
-        TXByte = New Byte() {&H20, 0, CType(StartPoint, Byte)}
-        Array.Resize(TXByte, StartPoint + 2)
+        TXByte = New Byte() {&H20, 0, CType(Length, Byte)}
+        Array.Resize(TXByte, Length + 2)
 
-        ' Filling starts at index 3, so slot 2 keeps its -501 - EndPoint tag.
-        For i = 3 To StartPoint + 1
+        ' Filling starts at index 3, so slot 2 keeps its -501 - StartPoint tag.
+        For i = 3 To Length + 1
             TXAddress(i) = -500
             TXByte(i) = 1
         Next
 
         ' Position at database entry
-        NewTrans.SetParameters(New Byte() {117, &H20, 0, CType(StartPoint - 1, Byte)}, TXAddress, TXByte, 2, 2000, False, 0)
+        NewTrans.SetParameters(New Byte() {117, &H20, 0, CType(Length - 1, Byte)}, TXAddress, TXByte, 2, 2000, False, 0)
         CommsTransList.AddTransaction(NewTrans)
 
     End Sub
