@@ -60,7 +60,7 @@ Public Class SSMProtocoli92
             New Byte() {mb, rb, 0}, 2, 500)
         ' Set after SetParameters, because SetParameters resets the sync rules and clears the data
         ' log flag.
-        ReadTran.SetSyncRules(SerialTransaction.CheckSyncResult.SyncTimeout)
+        ReadTran.SetSyncRules(3)
         ReadTran.SetDataLogFlag(True)
         CommsTransList.AddTransaction(ReadTran)
     End Sub
@@ -134,7 +134,7 @@ Public Class SSMProtocoli92
         QuietLink.SetParameters(New Byte() {&H12}, _
             New Int32() {}, _
             New Byte() {}, 1, 1000, , 500)
-        QuietLink.SetSyncRules(SerialTransaction.CheckSyncResult.SyncTimeout)
+        QuietLink.SetSyncRules(3)
         CommsTransList.AddTransaction(QuietLink)
 
     End Sub

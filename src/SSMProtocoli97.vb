@@ -57,7 +57,7 @@ Public Class SSMProtocoli97
         ReadTran.SetParameters(New Byte() {&H78, mb, rb, 0}, _
             New Int32() {-1, -1, NextAddress}, _
             New Byte() {mb, rb, 0}, 2, 500)
-        ReadTran.SetSyncRules(SerialTransaction.CheckSyncResult.SyncTimeout)
+        ReadTran.SetSyncRules(3)
         ReadTran.SetDataLogFlag(True)
         CommsTransList.AddTransaction(ReadTran)
     End Sub
@@ -213,7 +213,7 @@ Public Class SSMProtocoli97
         QuietLink.SetParameters(New Byte() {&H12}, _
             New Int32() {}, _
             New Byte() {}, 1, 1000, , 400)
-        QuietLink.SetSyncRules(SerialTransaction.CheckSyncResult.SyncTimeout)
+        QuietLink.SetSyncRules(3)
         CommsTransList.AddTransaction(QuietLink)
 
     End Sub
