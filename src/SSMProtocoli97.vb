@@ -91,13 +91,13 @@ Public Class SSMProtocoli97
         Dim lb As Byte = CByte(LSByte)
         Dim mb As Byte = CByte(MSByte)
 
-        Dim ReadTran As New SerialTransaction
+        Dim WriteTran As New SerialTransaction
 
-        ReadTran.SetParameters(New Byte() {&HAA, mb, lb, ReadCommand.DataValue}, _
+        WriteTran.SetParameters(New Byte() {&HAA, mb, lb, ReadCommand.DataValue}, _
             New Int32() {-1, -1, ReadCommand.Address}, _
             New Byte() {mb, lb, 1}, 2, 500)
 
-        CommsTransList.AddTransaction(ReadTran)
+        CommsTransList.AddTransaction(WriteTran)
     End Sub
 
     Public Overrides Function GetMaxReadBytes() As Int32
