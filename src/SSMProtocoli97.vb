@@ -176,7 +176,7 @@ Public Class SSMProtocoli97
             ' maximum of 63.
             ReadTran.SetParameters(New Byte() {&H78, mb, rb, numreads}, _
                 TransAddresses, _
-                TransData, 2, CType(400 + 10 * RangeOfTargetAddresses, Int32))
+                TransData, 2, 400 + 10 * RangeOfTargetAddresses)
             CommsTransList.AddTransaction(ReadTran)
 
             ' Commands below the base or above the highest counted address still get single reads.
