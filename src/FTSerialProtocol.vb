@@ -487,7 +487,7 @@ Public Class FTSerialProtocol
         ' and a line break are written.
         For ItemIndex = StartPosition To StartPosition + NumBytes - 1
             DebugWriter.Write(" ")
-            DebugWriter.Write(ByteArray(ItemIndex.ToString))
+            DebugWriter.Write(ByteArray(ItemIndex))
         Next
         DebugWriter.WriteLine()
     End Sub
