@@ -300,9 +300,7 @@ Public Class CommandQueue
     ''' commands.
     ''' </summary>
     Public Function EstimateQueueLength() As Integer
-        Dim iCommandsWaiting As Integer
-        iCommandsWaiting = AppendQueue.Count() + MainQueue.Count() + DemandQueue.Count() + HoldingQueue.Count()
-        Return iCommandsWaiting
+        Return AppendQueue.Count() + MainQueue.Count() + DemandQueue.Count() + HoldingQueue.Count()
     End Function
 
 End Class
