@@ -283,10 +283,10 @@ Public Class MemoryMap
         Me.PageLock.ExitReadLock()
     End Sub
     Public Sub Deregister(ByRef NotifyObject As MemoryDataSink)
-        Dim NoOp As MemoryDataSink.CallbackMemoryUpdate = AddressOf NotifyObject.MemoryUpdate
+        Dim Callback As MemoryDataSink.CallbackMemoryUpdate = AddressOf NotifyObject.MemoryUpdate
         Me.PageLock.EnterReadLock()
         For Each MemoryPage As MemoryBlock In Me.MemoryPages
-            MemoryPage.RemoveAllNotifications(NoOp)
+            MemoryPage.RemoveAllNotifications(Callback)
         Next
         Me.PageLock.ExitReadLock()
     End Sub
