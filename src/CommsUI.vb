@@ -166,7 +166,7 @@ Public Class CommsUI
     Private Sub SerialPortThreadRoutine(ByVal InputData As Object)
         Dim bMemInitShare As Boolean
         Dim notifColour As System.Drawing.Color
-        Dim notifpercent As Integer
+        Dim notifIndex As Integer
         Dim SerialComm As GenericProtocol
         Dim StatusNotification As String
         Dim newCommsHandler As GenericProtocol
@@ -206,8 +206,8 @@ Public Class CommsUI
             End If
 
             Do While SerialComm.IsStatusUpdateAvailable()
-                SerialComm.GetStatusUpdate(StatusNotification, notifColour, notifpercent)
-                StatusUpdateCtrl.RemoteUpdateStatusCtrl(StatusNotification, notifColour, notifpercent)
+                SerialComm.GetStatusUpdate(StatusNotification, notifColour, notifIndex)
+                StatusUpdateCtrl.RemoteUpdateStatusCtrl(StatusNotification, notifColour, notifIndex)
             Loop
             ' The current protocol is closed before its replacement is initialised on the same
             ' connection name.
@@ -231,8 +231,8 @@ Public Class CommsUI
         SerialComm.CloseSession()
         ' Only one pending status update is shown after the session ends.
         If (SerialComm.IsStatusUpdateAvailable()) Then
-            SerialComm.GetStatusUpdate(StatusNotification, notifColour, notifpercent)
-            StatusUpdateCtrl.RemoteUpdateStatusCtrl(StatusNotification, notifColour, notifpercent)
+            SerialComm.GetStatusUpdate(StatusNotification, notifColour, notifIndex)
+            StatusUpdateCtrl.RemoteUpdateStatusCtrl(StatusNotification, notifColour, notifIndex)
         End If
         If (SerialComm.IsUserPinRequired()) Then
             'Automatically do a connection protocol...
