@@ -453,8 +453,8 @@ Public Class Form1
 
             ' Must stay "1" to match the version check in OpenFileDialog2_FileOk.
             ParameterSpace.TabData.Ver = "1"
-            ' A ParamDefinition of 0 means nothing is written and no message is shown.
-            If ECUHardware.Version.ParamDefinition = 0 Then
+            ' A ParamDefinition of Unknown means nothing is written and no message is shown.
+            If ECUHardware.Version.ParamDefinition = ECUVersion.ParamDef.Unknown Then
                 Exit Sub
             Else
 
