@@ -800,12 +800,12 @@ Public Class Form1
 
     Private Sub ConfigureAutoMarkTool()
         If ParameterSpace.Definition.IsCollectionLoaded Then
-            Dim EngSpeedParamTarget As Parameter
+            Dim KnockCountParamTarget As Parameter
             ' The auto-mark rule is set only when the loaded definition contains "Knock Event
             ' Counter".
-            EngSpeedParamTarget = CType(ParameterSpace.Definition.GetParameter("Knock Event Counter"), Parameter)
-            If (Not EngSpeedParamTarget Is Nothing) Then
-                ECUHardware.AutoMarkTool.SetAutoMarkRule(EngSpeedParamTarget.GetNumericAddress, AutoMarker.AutoMarkRuleType.RuleChanges, 1000, 0)
+            KnockCountParamTarget = CType(ParameterSpace.Definition.GetParameter("Knock Event Counter"), Parameter)
+            If (Not KnockCountParamTarget Is Nothing) Then
+                ECUHardware.AutoMarkTool.SetAutoMarkRule(KnockCountParamTarget.GetNumericAddress, AutoMarker.AutoMarkRuleType.RuleChanges, 1000, 0)
             End If
 
 
