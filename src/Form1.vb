@@ -293,24 +293,24 @@ Public Class Form1
                             WriteFile.WriteLine("Object: " + uo.Name)
                             For Each prm As Parameter In uo.Objects
                                 WriteFile.WriteLine("Parameter: " + prm.Description)
-                                Dim cntr, foo As Integer
+                                Dim cntr, cellValue As Integer
                                 cntr = 0
-                                foo = -1
-                                Dim bar As String = ""
+                                cellValue = -1
+                                Dim rowText As String = ""
 
                                 ' Writes one line per Y row, holding SizeX values joined by ", ".
                                 ' The trailing ", " is cut off, so the values 1, 2 and 3 give "1,
                                 ' 2, 3".
                                 For k As Integer = 0 To prm.ParamdataStore.iParam.SizeY - 1
                                     For i As Integer = 0 To prm.ParamdataStore.iParam.SizeX - 1
-                                        foo = prm.ParamdataStore.GetData(i, k)
-                                        bar = bar + foo.ToString + ", "
+                                        cellValue = prm.ParamdataStore.GetData(i, k)
+                                        rowText = rowText + cellValue.ToString + ", "
 
                                         cntr = cntr + 1
                                     Next
 
-                                    WriteFile.WriteLine(bar.Remove(bar.Length - 2))
-                                    bar = ""
+                                    WriteFile.WriteLine(rowText.Remove(rowText.Length - 2))
+                                    rowText = ""
 
                                 Next
                                 ' A blank line ends each parameter block.
@@ -348,16 +348,16 @@ Public Class Form1
     ''' </summary>
     Private Function GetRealChild() As Object
 
-        Dim foo As Control = ActiveControl.GetChildAtPoint(ActiveControl.PointToClient(Cursor.Position))
-        Dim bar As Control = Nothing
-        If Not foo Is Nothing Then
+        Dim child As Control = ActiveControl.GetChildAtPoint(ActiveControl.PointToClient(Cursor.Position))
+        Dim realChild As Control = Nothing
+        If Not child Is Nothing Then
 
             'check to see if the child found is a TableLayoutPanel
-            If foo.GetType().ToString = "System.Windows.Forms.TableLayoutPanel" Then
-                bar = foo.GetChildAtPoint(foo.PointToClient(Cursor.Position))
+            If child.GetType().ToString = "System.Windows.Forms.TableLayoutPanel" Then
+                realChild = child.GetChildAtPoint(child.PointToClient(Cursor.Position))
             End If
         End If
-        Return bar
+        Return realChild
     End Function
 
     Private Sub NewToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewToolStripButton.Click
