@@ -78,7 +78,7 @@ Partial Public Class ELRALIXTabControl
     End Sub
 
     Private Sub FillStripTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles NameChangeTextBox.KeyPress
-        If e.KeyChar = CType(ChrW(Keys.Return), Char) Then
+        If e.KeyChar = ChrW(Keys.Return) Then
             ' The name is replaced at the same index so TabViewNames stays in tab order.
             TabPages(SelectedIndex).Text = NameChangeTextBox.Text
             TabData.TabViewNames.RemoveAt(SelectedIndex)
