@@ -48,7 +48,6 @@ Partial Public Class ELRALIXTabControl
             For Each Item As ViewData In TabData.TabViewDataColl
                 ' An entry matches only when both the name and the full type name agree.
                 If Item.Name = setUserObj.Name And Item.Type = Form1.MdiChildren(i).GetType.FullName Then
-                    Dim fontconverter As System.ComponentModel.TypeConverter = ComponentModel.TypeDescriptor.GetConverter(GetType(Font))
                     TabLoc = setView.Location
                     TabSize = setView.Size
                     Item.Postion = TabLoc
