@@ -45,7 +45,7 @@ Partial Public Class ELRALIXLogTreeView
 
     Private Sub AddLogTreeNode(ByRef tree_object As TreeObject)
         Dim tempNode As New System.Windows.Forms.TreeNode()
-        Dim df As TreeNode = Me.Nodes.Add(tree_object.Name)
+        Me.Nodes.Add(tree_object.Name)
         Dim user_object As UserObject
         For Each user_object In tree_object.Objects
             Me.Nodes(Me.Nodes.Count - 1).Nodes.Add(user_object.Name)
