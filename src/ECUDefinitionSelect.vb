@@ -5,8 +5,7 @@ Public Class ECUDefinitionSelect
         ' Rows follow enum value order, since GetValues sorts by value.
         For Each ParamDef As ECUVersion.ParamDef In System.Enum.GetValues(GetType(ECUVersion.ParamDef))
             If ParamDef = ECUVersion.ParamDef.Unknown Then Continue For
-            Dim Name As String = ParamDef.ToString()
-            Dim Item As ListViewItem = ECUDefSelList.Items.Add(Name)
+            ECUDefSelList.Items.Add(ParamDef.ToString())
         Next
     End Sub
 
