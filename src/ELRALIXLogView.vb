@@ -144,8 +144,7 @@ Public Class ELRALIXLogView
                 ' In VB "\n" is two literal characters, not a newline, so adding 2 keeps the
                 ' description plus that marker and drops the previous value.
                 Dim loc As Integer = existingstring.IndexOf("\n")
-                Dim anotherloc = loc + 2
-                Dim firstpart As String = existingstring.Substring(0, anotherloc)
+                Dim firstpart As String = existingstring.Substring(0, loc + 2)
                 Dim val As Single = CType(ParameterSpace.Definition.GetParameterbyAddress(cmd.Address), Parameter).GetConversionObject.ConvertRawToString(cmd.DataValue)
                 Chart1.Series(SeriesNum).LegendText = firstpart + val.ToString
                 ' TrackBar2 at 100, its initial value, keeps the view following the newest point.
