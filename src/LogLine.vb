@@ -41,9 +41,7 @@ Public Class LogLine
             ' Stamp is written in seconds: 12345 becomes 12.345.
             Dim TimeSec As Double = LineTimeStamp / 1000
 
-            Dim Timestring As String = TimeSec.ToString(Globalization.CultureInfo.InvariantCulture)
-
-            .Write(Timestring)
+            .Write(TimeSec.ToString(Globalization.CultureInfo.InvariantCulture))
 
             ' Only the data bytes follow the time, in the order they were added. Address and
             ' validity are not written.
