@@ -71,8 +71,7 @@ Partial Public Class ELRALIXLogTreeView
                 GraphWindow2.Show()
 
                 ' Records the window under the tab selected at the time it opens.
-                Dim X As New ViewData(Form1.TabControl1.SelectedIndex, User_Object.Name, GraphWindow2.Location, GraphWindow2.Size, GraphWindow2.GetType.FullName)
-                ParameterSpace.TabData.TabViewDataColl.Add(X)
+                ParameterSpace.TabData.TabViewDataColl.Add(New ViewData(Form1.TabControl1.SelectedIndex, User_Object.Name, GraphWindow2.Location, GraphWindow2.Size, GraphWindow2.GetType.FullName))
             ElseIf User_Object.Graph = UserObject.GraphType.TwoDLog Then
                 Dim GraphWindow2 As New ELRALIXLogView(User_Object)
                 User_Object.AddView(GraphWindow2)
@@ -81,8 +80,7 @@ Partial Public Class ELRALIXLogTreeView
                 GraphWindow2.StartPosition = FormStartPosition.Manual
                 GraphWindow2.Show()
 
-                Dim X As New ViewData(Form1.TabControl1.SelectedIndex, User_Object.Name, GraphWindow2.Location, GraphWindow2.Size, GraphWindow2.GetType.FullName)
-                ParameterSpace.TabData.TabViewDataColl.Add(X)
+                ParameterSpace.TabData.TabViewDataColl.Add(New ViewData(Form1.TabControl1.SelectedIndex, User_Object.Name, GraphWindow2.Location, GraphWindow2.Size, GraphWindow2.GetType.FullName))
             End If
 
         End If
@@ -256,8 +254,7 @@ Partial Public Class ELRALIXLogTreeView
                     GraphWindow2.Show()
 
 
-                    Dim X As New ViewData(Form1.TabControl1.SelectedIndex, User_Object.Name, GraphWindow2.Location, GraphWindow2.Size, GraphWindow2.GetType.FullName)
-                    ParameterSpace.TabData.TabViewDataColl.Add(X)
+                    ParameterSpace.TabData.TabViewDataColl.Add(New ViewData(Form1.TabControl1.SelectedIndex, User_Object.Name, GraphWindow2.Location, GraphWindow2.Size, GraphWindow2.GetType.FullName))
 
 
                 End If
@@ -286,8 +283,7 @@ Partial Public Class ELRALIXLogTreeView
             GraphWindow2.Show()
 
 
-            Dim X As New ViewData(Form1.TabControl1.SelectedIndex, User_Object.Name, GraphWindow2.Location, GraphWindow2.Size, GraphWindow2.GetType.FullName)
-            ParameterSpace.TabData.TabViewDataColl.Add(X)
+            ParameterSpace.TabData.TabViewDataColl.Add(New ViewData(Form1.TabControl1.SelectedIndex, User_Object.Name, GraphWindow2.Location, GraphWindow2.Size, GraphWindow2.GetType.FullName))
         End If
 
     End Sub
