@@ -279,8 +279,7 @@ Public Class ELRALIXDigitalLogView
 
             ' Records the new graph's tab, name, location, size and type so its layout can be kept
             ' with the tab data.
-            Dim vd As ViewData = New ViewData(Form1.TabControl1.SelectedIndex, iUserObj.Name, newEDV.Location, newEDV.Size, newEDV.GetType.FullName)
-            ParameterSpace.TabData.TabViewDataColl.Add(vd)
+            ParameterSpace.TabData.TabViewDataColl.Add(New ViewData(Form1.TabControl1.SelectedIndex, iUserObj.Name, newEDV.Location, newEDV.Size, newEDV.GetType.FullName))
 
         End If
 
