@@ -85,10 +85,10 @@ Public Class ELRALIXLogView
         ECUHardware.Memory.RegisterMemoryLocation(LogAddress, 1, Me)
         Addr.Add(LogAddress)
 
-        Dim scripts As ContextMenuStrip = New ContextMenuStrip
-        Me.ContextMenuStrip = scripts
+        Dim scm As ContextMenuStrip = New ContextMenuStrip
+        Me.ContextMenuStrip = scm
         DeleteMenuItem.Text = "Delete Ranges"
-        scripts.Items.AddRange(New ToolStripItem() {DeleteMenuItem})
+        scm.Items.AddRange(New ToolStripItem() {DeleteMenuItem})
 
     End Sub
 
