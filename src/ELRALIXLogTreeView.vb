@@ -87,10 +87,10 @@ Partial Public Class ELRALIXLogTreeView
     End Sub
     Private Function CheckedNodesNumber() As Integer
         Dim nodeNum As Integer = 0
-        Dim i2 As TreeNode
+        Dim childNode As TreeNode
         ' Counts only the channels under the first root node.
-        For Each i2 In Me.Nodes.Item(0).Nodes
-            If (i2.Checked = True) Then
+        For Each childNode In Me.Nodes.Item(0).Nodes
+            If (childNode.Checked = True) Then
                 nodeNum = nodeNum + 1
             End If
         Next
