@@ -225,9 +225,6 @@ Public Class ELRALIXDataGridView
 
         ' Highlight current trace spot
         Dim LogValueToUse As Single
-        Dim TempXindex As Integer
-        Dim TempYindex As Integer
-        Dim LookingFor As Single
         Dim TopIndex As Integer
         Dim TempIndex As Integer
         Dim FoundIt As Boolean = False
@@ -455,8 +452,6 @@ Public Class ELRALIXDataGridView
         'need to get actual datagrid cell id!
         Dim CellVal As Double
         Dim index As Integer
-        Dim HorizontalIndex As Integer
-        Dim VerticalIndex As Integer
 
         ' Set by the editing control's Escape key. The typed text is dropped and the grid is
         ' redrawn from the store.
@@ -1350,7 +1345,6 @@ Public Class ELRALIXDataGridView
 
     Private Sub ELRALIXDataGridView_Resize(sender As Object, e As System.EventArgs) Handles MyBase.Resize
         Dim ufont As Font
-        Dim prevFont As Font
 
         ' Scroll bars are off, so rows are sized to fit exactly. A height of 161 with 8 rows gives
         ' 20 px rows.
@@ -1392,7 +1386,6 @@ Public Class ELRALIXDataGridView
         Dim TestFont As Font = New Font(OriginalFont.FontFamily, OriginalFont.Size, OriginalFont.Style, GraphicsUnit.Pixel)
         Dim EmHeight As Single
         Dim LineSpacing As Single
-        Dim Scale As Single
 
         ' Heights below 10 px are raised to 10, and the resulting size is never below 2 px.
         If UserFontSize < 10.0F Then UserFontSize = 10.0F
