@@ -24,7 +24,7 @@ Imports System.ComponentModel
 
         iUserObj = UsrObj
         GridType = CType(UsrObj.Grid, UserObject.UserObjectType)
-        Dim lParameterY, lParameterX As Parameter
+        Dim lParameterX As Parameter
         Dim temp As Parameter
         Dim formTTL As String = ""
         Dim temp2 As String
