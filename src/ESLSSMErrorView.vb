@@ -76,7 +76,6 @@ Public Class ESLSSMErrorView
         Dim setBits As Integer
         Dim temp As Integer
         Dim tempString As String
-        Dim Persistence As SSMErrorParameter.SSMErrorPersistence
 
         tempString = ""
 
