@@ -960,8 +960,8 @@ Public Class ELRALIXDataGridView
         InkFromRow = GetData(lowCol, highRow)
         InkToCol = GetData(highCol, highRow)
 
-        dInkRowLeft = CInt(InkFromRow - startRowLeft) / InkToRow
-        dInkRowRight = CInt(InkToCol - startRowRight) / InkToRow
+        dInkRowLeft = (InkFromRow - startRowLeft) / InkToRow
+        dInkRowRight = (InkToCol - startRowRight) / InkToRow
 
         InkIndex = 1
         RawDataStore.CreateUndoCommand()
@@ -1207,19 +1207,19 @@ Public Class ELRALIXDataGridView
 
     Private Sub AddStripTextBox_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles AddStripTextBox.KeyPress
         ' Enter applies the typed number in the current display units to the selection.
-        If (e.KeyChar = CChar(ChrW(13))) And IsNumeric(AddStripTextBox.Text) Then
+        If (e.KeyChar = ChrW(13)) And IsNumeric(AddStripTextBox.Text) Then
             DataModified(CDbl(AddStripTextBox.Text), "Add")
         End If
     End Sub
 
     Private Sub ScaleStripTextBox_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles ScaleStripTextBox.KeyPress
-        If (e.KeyChar = CChar(ChrW(13))) And IsNumeric(ScaleStripTextBox.Text) Then
+        If (e.KeyChar = ChrW(13)) And IsNumeric(ScaleStripTextBox.Text) Then
             DataModified(CDbl(ScaleStripTextBox.Text), "Scale")
         End If
     End Sub
 
     Private Sub FillStripTextBox_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles FillStripTextBox.KeyPress
-        If (e.KeyChar = CChar(ChrW(13))) And IsNumeric(FillStripTextBox.Text) Then
+        If (e.KeyChar = ChrW(13)) And IsNumeric(FillStripTextBox.Text) Then
             DataModified(CDbl(FillStripTextBox.Text), "Fill")
         End If
     End Sub
