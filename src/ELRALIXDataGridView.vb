@@ -601,9 +601,7 @@ Public Class ELRALIXDataGridView
     End Function
 
     Public Function ConvertBackToRaw(ByVal ConvertedValue As Object) As Object
-        Dim Index As Integer
-        Index = iParam.GetConversionObject().ConvertNumberToRaw(CSng(ConvertedValue))
-        Return Index
+        Return iParam.GetConversionObject().ConvertNumberToRaw(CSng(ConvertedValue))
     End Function
 
     ''' <summary>
