@@ -930,10 +930,10 @@ Public Class ELRALIXDataGridView
         Dim RowRight As Integer
         Dim startRowLeft As Integer
         Dim startRowRight As Integer
-        Dim InkFromRow As Integer
+        Dim endRowLeft As Integer
         Dim InkToRow As Integer
         Dim InkFromCol As Integer
-        Dim InkToCol As Integer
+        Dim endRowRight As Integer
 
         Dim dInkRowLeft As Double
         Dim dInkRowRight As Double
@@ -951,15 +951,15 @@ Public Class ELRALIXDataGridView
         InkToRow = highRow - lowRow
         InkFromCol = highCol - lowCol
 
-        ' The four bounding-box corners. InkFromRow holds the bottom-left value and InkToCol the
+        ' The four bounding-box corners. endRowLeft holds the bottom-left value and endRowRight the
         ' bottom-right value.
         startRowLeft = GetData(lowCol, lowRow)
         startRowRight = GetData(highCol, lowRow)
-        InkFromRow = GetData(lowCol, highRow)
-        InkToCol = GetData(highCol, highRow)
+        endRowLeft = GetData(lowCol, highRow)
+        endRowRight = GetData(highCol, highRow)
 
-        dInkRowLeft = (InkFromRow - startRowLeft) / InkToRow
-        dInkRowRight = (InkToCol - startRowRight) / InkToRow
+        dInkRowLeft = (endRowLeft - startRowLeft) / InkToRow
+        dInkRowRight = (endRowRight - startRowRight) / InkToRow
 
         InkIndex = 1
         RawDataStore.CreateUndoCommand()
