@@ -810,7 +810,7 @@ Public Class ELRALIXDataGridView
         Dim LastIndex As Integer
         Dim dInkIndex As Double
         Dim InkIndex As Integer
-        Dim InkCol As Integer
+        Dim InkValueTop As Integer
         Dim InkFromRow As Integer
         Dim InkToRow As Integer
         Dim val As Integer
@@ -842,10 +842,10 @@ Public Class ELRALIXDataGridView
             ' The step per row within each column. With top 10 and bottom 20 over rows 0..4 the
             ' step is 2.5, giving 10, 12, 15, 18, 20 (CInt rounds .5 to even).
             dInkIndex = (GetData(InkIndex, highRow) - GetData(InkIndex, lowRow)) / InkToRow
-            InkCol = GetData(InkIndex, lowRow)
+            InkValueTop = GetData(InkIndex, lowRow)
             ' Stops before highRow; the bottom value is the end point and stays unchanged.
             For LastIndex = lowRow To highRow - 1
-                val = CInt(InkCol + dInkIndex * FirstIndex)
+                val = CInt(InkValueTop + dInkIndex * FirstIndex)
                 val = RawLimitCheck(val)
                 SetData(InkIndex, LastIndex, val)
                 FirstIndex = FirstIndex + 1
@@ -867,7 +867,7 @@ Public Class ELRALIXDataGridView
         Dim LastIndex As Integer
         Dim dInkIndex As Double
         Dim InkIndex As Integer
-        Dim InkCol As Integer
+        Dim InkValueLeft As Integer
         Dim InkFromCol As Integer
         Dim InkToCol As Integer
         Dim val As Integer
@@ -894,9 +894,9 @@ Public Class ELRALIXDataGridView
             ' Step per column within each row, from the lowCol value to the highCol value. The
             ' highCol cell is left unchanged.
             dInkIndex = (GetData(highCol, InkIndex) - GetData(lowCol, InkIndex)) / (InkFromCol)
-            InkCol = CInt(GetData(lowCol, InkIndex))
+            InkValueLeft = CInt(GetData(lowCol, InkIndex))
             For LastIndex = lowCol To highCol - 1
-                val = CInt(InkCol + dInkIndex * FirstIndex)
+                val = CInt(InkValueLeft + dInkIndex * FirstIndex)
                 val = RawLimitCheck(val)
                 SetData(LastIndex, InkIndex, val)
                 FirstIndex = FirstIndex + 1
