@@ -124,8 +124,8 @@ Imports System.ComponentModel
                 ' A table wider than tall puts its axis in a row under the data with a flat label.
                 ' Otherwise the axis is a column on the left with a rotated label.
                 If lParameterX.SizeX > lParameterX.SizeY Then
-                    lx.Margin = New System.Windows.Forms.Padding(2, 0, CInt(2), 0)
-                    ELRALIXDataGridViews(0).Margin = New System.Windows.Forms.Padding(CInt(2), CInt(2), CInt(2), 0)
+                    lx.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
+                    ELRALIXDataGridViews(0).Margin = New System.Windows.Forms.Padding(2, 2, 2, 0)
                     Dim l As Label = New Label
                     l.Dock = DockStyle.Fill
                     l.Font = ELRALIXDataGridViews(0).DefaultCellStyle.Font
@@ -155,8 +155,8 @@ Imports System.ComponentModel
                     InitializeComponent()
 
                 Else
-                    lx.Margin = New System.Windows.Forms.Padding(CInt(0), CInt(2), CInt(0), CInt(2))
-                    ELRALIXDataGridViews(0).Margin = New System.Windows.Forms.Padding(CInt(0), CInt(2), CInt(2), CInt(2))
+                    lx.Margin = New System.Windows.Forms.Padding(0, 2, 0, 2)
+                    ELRALIXDataGridViews(0).Margin = New System.Windows.Forms.Padding(0, 2, 2, 2)
                     Dim l As RotatedLabel = New RotatedLabel
                     l.Dock = DockStyle.Fill
                     l.Font = ELRALIXDataGridViews(0).DefaultCellStyle.Font
