@@ -68,8 +68,8 @@ Public Class ELRALIXScaleGridView
 
         'Size Mins and FillWeight to account for uneven tables
         For I7 As Integer = 1 To Me.ColumnCount
-            DirectCast(Me.Columns.Item(I7 - 1), DataGridViewColumn).MinimumWidth = 20
-            DirectCast(Me.Columns.Item(I7 - 1), DataGridViewColumn).FillWeight = 50
+            Me.Columns.Item(I7 - 1).MinimumWidth = 20
+            Me.Columns.Item(I7 - 1).FillWeight = 50
         Next
 
         ' The step is 256 divided by the larger dimension. With 16 columns the values are 0, 16
@@ -81,7 +81,7 @@ Public Class ELRALIXScaleGridView
             For I7 As Integer = 1 To ColumnCount
                 Dim MyValueXX = CInt(((I7 - 1) * (256 / Div1X)))
                 If iParam.LogParameter Is Nothing Then
-                    Me.Rows.Item(0).Cells.Item(I7 - 1).Value = CInt(MyValueXX)
+                    Me.Rows.Item(0).Cells.Item(I7 - 1).Value = MyValueXX
                 Else
                     Me.Rows.Item(0).Cells.Item(I7 - 1).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
                 End If
@@ -92,7 +92,7 @@ Public Class ELRALIXScaleGridView
             For I7 As Integer = 1 To RowCount
                 Dim MyValueXX = CInt(((I7 - 1) * (256 / Div1X)))
                 If iParam.LogParameter Is Nothing Then
-                    Me.Rows.Item(I7 - 1).Cells.Item(0).Value = CInt(MyValueXX)
+                    Me.Rows.Item(I7 - 1).Cells.Item(0).Value = MyValueXX
                 Else
                     Me.Rows.Item(I7 - 1).Cells.Item(0).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
                 End If
@@ -116,7 +116,7 @@ Public Class ELRALIXScaleGridView
             For I7 As Integer = 1 To ColumnCount
                 Dim MyValueXX = CInt(((I7 - 1) * (256 / Div1X)))
                 If iParam.LogParameter Is Nothing Or Converted = False Then
-                    Me.Rows.Item(0).Cells.Item(I7 - 1).Value = CInt(MyValueXX)
+                    Me.Rows.Item(0).Cells.Item(I7 - 1).Value = MyValueXX
                 Else
                     Me.Rows.Item(0).Cells.Item(I7 - 1).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
                 End If
@@ -127,7 +127,7 @@ Public Class ELRALIXScaleGridView
             For I7 As Integer = 1 To RowCount
                 Dim MyValueXX = CInt(((I7 - 1) * (256 / Div1X)))
                 If iParam.LogParameter Is Nothing Or Converted = False Then
-                    Me.Rows.Item(I7 - 1).Cells.Item(0).Value = CInt(MyValueXX)
+                    Me.Rows.Item(I7 - 1).Cells.Item(0).Value = MyValueXX
                 Else
                     Me.Rows.Item(I7 - 1).Cells.Item(0).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
                 End If
