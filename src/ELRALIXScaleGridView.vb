@@ -27,7 +27,7 @@ Public Class ELRALIXScaleGridView
         'Fill in the Data Table
         Me.ColumnCount = Me.GridSizeX + 1
         Me.Rows.Clear()
-        For I7 As Integer = 0 To Me.GridSizeY
+        For dgvRow As Integer = 0 To Me.GridSizeY
             Me.Rows.Add()
         Next
 
@@ -67,9 +67,9 @@ Public Class ELRALIXScaleGridView
         ContextMenu1.Items.AddRange(New ToolStripItem() {Me.ConvertMenuItem})
 
         'Size Mins and FillWeight to account for uneven tables
-        For I7 As Integer = 1 To Me.ColumnCount
-            Me.Columns.Item(I7 - 1).MinimumWidth = 20
-            Me.Columns.Item(I7 - 1).FillWeight = 50
+        For dgvCol As Integer = 1 To Me.ColumnCount
+            Me.Columns.Item(dgvCol - 1).MinimumWidth = 20
+            Me.Columns.Item(dgvCol - 1).FillWeight = 50
         Next
 
         ' The step is 256 divided by the larger dimension. With 16 columns the values are 0, 16
@@ -78,25 +78,25 @@ Public Class ELRALIXScaleGridView
 
         'Create headers for the DataGrid
         If Me.ColumnCount > Me.RowCount Then
-            For I7 As Integer = 1 To ColumnCount
-                Dim MyValueXX = CInt(((I7 - 1) * (256 / Div1X)))
+            For dgvCol As Integer = 1 To ColumnCount
+                Dim MyValueXX = CInt(((dgvCol - 1) * (256 / Div1X)))
                 If iParam.LogParameter Is Nothing Then
-                    Me.Rows.Item(0).Cells.Item(I7 - 1).Value = MyValueXX
+                    Me.Rows.Item(0).Cells.Item(dgvCol - 1).Value = MyValueXX
                 Else
-                    Me.Rows.Item(0).Cells.Item(I7 - 1).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
+                    Me.Rows.Item(0).Cells.Item(dgvCol - 1).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
                 End If
 
-                Me.Rows.Item(0).Cells.Item(I7 - 1).Style.BackColor = Color.Gray
+                Me.Rows.Item(0).Cells.Item(dgvCol - 1).Style.BackColor = Color.Gray
             Next
         Else
-            For I7 As Integer = 1 To RowCount
-                Dim MyValueXX = CInt(((I7 - 1) * (256 / Div1X)))
+            For dgvRow As Integer = 1 To RowCount
+                Dim MyValueXX = CInt(((dgvRow - 1) * (256 / Div1X)))
                 If iParam.LogParameter Is Nothing Then
-                    Me.Rows.Item(I7 - 1).Cells.Item(0).Value = MyValueXX
+                    Me.Rows.Item(dgvRow - 1).Cells.Item(0).Value = MyValueXX
                 Else
-                    Me.Rows.Item(I7 - 1).Cells.Item(0).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
+                    Me.Rows.Item(dgvRow - 1).Cells.Item(0).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
                 End If
-                Me.Rows.Item(I7 - 1).Cells.Item(0).Style.BackColor = Color.Gray
+                Me.Rows.Item(dgvRow - 1).Cells.Item(0).Style.BackColor = Color.Gray
             Next
         End If
 
@@ -113,25 +113,25 @@ Public Class ELRALIXScaleGridView
 
         'Create headers for the DataGrid
         If Me.ColumnCount > Me.RowCount Then
-            For I7 As Integer = 1 To ColumnCount
-                Dim MyValueXX = CInt(((I7 - 1) * (256 / Div1X)))
+            For dgvCol As Integer = 1 To ColumnCount
+                Dim MyValueXX = CInt(((dgvCol - 1) * (256 / Div1X)))
                 If iParam.LogParameter Is Nothing Or Converted = False Then
-                    Me.Rows.Item(0).Cells.Item(I7 - 1).Value = MyValueXX
+                    Me.Rows.Item(0).Cells.Item(dgvCol - 1).Value = MyValueXX
                 Else
-                    Me.Rows.Item(0).Cells.Item(I7 - 1).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
+                    Me.Rows.Item(0).Cells.Item(dgvCol - 1).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
                 End If
 
-                Me.Rows.Item(0).Cells.Item(I7 - 1).Style.BackColor = Color.Gray
+                Me.Rows.Item(0).Cells.Item(dgvCol - 1).Style.BackColor = Color.Gray
             Next
         Else
-            For I7 As Integer = 1 To RowCount
-                Dim MyValueXX = CInt(((I7 - 1) * (256 / Div1X)))
+            For dgvRow As Integer = 1 To RowCount
+                Dim MyValueXX = CInt(((dgvRow - 1) * (256 / Div1X)))
                 If iParam.LogParameter Is Nothing Or Converted = False Then
-                    Me.Rows.Item(I7 - 1).Cells.Item(0).Value = MyValueXX
+                    Me.Rows.Item(dgvRow - 1).Cells.Item(0).Value = MyValueXX
                 Else
-                    Me.Rows.Item(I7 - 1).Cells.Item(0).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
+                    Me.Rows.Item(dgvRow - 1).Cells.Item(0).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
                 End If
-                Me.Rows.Item(I7 - 1).Cells.Item(0).Style.BackColor = Color.Gray
+                Me.Rows.Item(dgvRow - 1).Cells.Item(0).Style.BackColor = Color.Gray
             Next
         End If
 
