@@ -79,22 +79,22 @@ Public Class ELRALIXScaleGridView
         'Create headers for the DataGrid
         If Me.ColumnCount > Me.RowCount Then
             For dgvCol As Integer = 1 To ColumnCount
-                Dim MyValueXX = CInt(((dgvCol - 1) * (256 / Div1X)))
+                Dim RawValue = CInt(((dgvCol - 1) * (256 / Div1X)))
                 If iParam.LogParameter Is Nothing Then
-                    Me.Rows.Item(0).Cells.Item(dgvCol - 1).Value = MyValueXX
+                    Me.Rows.Item(0).Cells.Item(dgvCol - 1).Value = RawValue
                 Else
-                    Me.Rows.Item(0).Cells.Item(dgvCol - 1).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
+                    Me.Rows.Item(0).Cells.Item(dgvCol - 1).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(RawValue)
                 End If
 
                 Me.Rows.Item(0).Cells.Item(dgvCol - 1).Style.BackColor = Color.Gray
             Next
         Else
             For dgvRow As Integer = 1 To RowCount
-                Dim MyValueXX = CInt(((dgvRow - 1) * (256 / Div1X)))
+                Dim RawValue = CInt(((dgvRow - 1) * (256 / Div1X)))
                 If iParam.LogParameter Is Nothing Then
-                    Me.Rows.Item(dgvRow - 1).Cells.Item(0).Value = MyValueXX
+                    Me.Rows.Item(dgvRow - 1).Cells.Item(0).Value = RawValue
                 Else
-                    Me.Rows.Item(dgvRow - 1).Cells.Item(0).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
+                    Me.Rows.Item(dgvRow - 1).Cells.Item(0).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(RawValue)
                 End If
                 Me.Rows.Item(dgvRow - 1).Cells.Item(0).Style.BackColor = Color.Gray
             Next
@@ -114,22 +114,22 @@ Public Class ELRALIXScaleGridView
         'Create headers for the DataGrid
         If Me.ColumnCount > Me.RowCount Then
             For dgvCol As Integer = 1 To ColumnCount
-                Dim MyValueXX = CInt(((dgvCol - 1) * (256 / Div1X)))
+                Dim RawValue = CInt(((dgvCol - 1) * (256 / Div1X)))
                 If iParam.LogParameter Is Nothing Or Converted = False Then
-                    Me.Rows.Item(0).Cells.Item(dgvCol - 1).Value = MyValueXX
+                    Me.Rows.Item(0).Cells.Item(dgvCol - 1).Value = RawValue
                 Else
-                    Me.Rows.Item(0).Cells.Item(dgvCol - 1).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
+                    Me.Rows.Item(0).Cells.Item(dgvCol - 1).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(RawValue)
                 End If
 
                 Me.Rows.Item(0).Cells.Item(dgvCol - 1).Style.BackColor = Color.Gray
             Next
         Else
             For dgvRow As Integer = 1 To RowCount
-                Dim MyValueXX = CInt(((dgvRow - 1) * (256 / Div1X)))
+                Dim RawValue = CInt(((dgvRow - 1) * (256 / Div1X)))
                 If iParam.LogParameter Is Nothing Or Converted = False Then
-                    Me.Rows.Item(dgvRow - 1).Cells.Item(0).Value = MyValueXX
+                    Me.Rows.Item(dgvRow - 1).Cells.Item(0).Value = RawValue
                 Else
-                    Me.Rows.Item(dgvRow - 1).Cells.Item(0).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(MyValueXX)
+                    Me.Rows.Item(dgvRow - 1).Cells.Item(0).Value = iParam.LogParameter.GetConversionObject.ConvertRawToString(RawValue)
                 End If
                 Me.Rows.Item(dgvRow - 1).Cells.Item(0).Style.BackColor = Color.Gray
             Next
