@@ -69,7 +69,7 @@ Public Class ELRALIXByteSelectView
         Dim stringvariable As String = ""
         Dim variable As Integer
         Dim SelectedOption As Integer = cbParamSel.SelectedIndex
-        If CType(Me.ByteSelParam, ByteSelectParameter).GetByteSelectionOption(SelectedOption, stringvariable, variable) Then
+        If Me.ByteSelParam.GetByteSelectionOption(SelectedOption, stringvariable, variable) Then
             ' Skipping equal values stops SetData and UpdateAll from writing back what was just
             ' read.
             If GetData() <> variable Then
