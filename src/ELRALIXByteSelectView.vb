@@ -66,14 +66,14 @@ Public Class ELRALIXByteSelectView
         UpdateAll()
     End Sub
     Private Sub cbParamSel_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbParamSel.SelectedIndexChanged
-        Dim stringvariable As String = ""
-        Dim variable As Integer
+        Dim OptionString As String = ""
+        Dim OptionValue As Integer
         Dim SelectedOption As Integer = cbParamSel.SelectedIndex
-        If Me.ByteSelParam.GetByteSelectionOption(SelectedOption, stringvariable, variable) Then
+        If Me.ByteSelParam.GetByteSelectionOption(SelectedOption, OptionString, OptionValue) Then
             ' Skipping equal values stops SetData and UpdateAll from writing back what was just
             ' read.
-            If GetData() <> variable Then
-                SetData(variable)
+            If GetData() <> OptionValue Then
+                SetData(OptionValue)
             End If
         End If
     End Sub
