@@ -73,7 +73,7 @@ Public Class ESLSSMErrorView
 
     Public Sub UpdateAll()
         Dim bit_set As Integer
-        Dim setBits As Integer
+        Dim updatedCount As Integer
         Dim temp As Integer
         Dim tempString As String
 
@@ -81,7 +81,7 @@ Public Class ESLSSMErrorView
 
         lbCurrentCodes.Items.Clear()
         lbStoredCodes.Items.Clear()
-        setBits = 0
+        updatedCount = 0
         For i As Integer = 0 To ArrayLengths
             bit_set = ErrorCodes(i)
 
@@ -108,12 +108,12 @@ Public Class ESLSSMErrorView
                 bit_set = bit_set >> 1
             Next
             ' Progress counts addresses answered since the last refresh, not fault bits.
-            If bUpdatedSinceRefresh(i) Then setBits = setBits + 1
+            If bUpdatedSinceRefresh(i) Then updatedCount = updatedCount + 1
         Next
 
         pbLoading.Minimum = 0
         pbLoading.Maximum = ArrayLengths + 1
-        pbLoading.Value = setBits
+        pbLoading.Value = updatedCount
 
     End Sub
 
