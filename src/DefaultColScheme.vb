@@ -9,7 +9,6 @@ Public Class DefaultColScheme
     ''' </summary>
     Public Overrides Function GetScalingColour(ByVal ScaleValue As Integer, ByVal MinimumValue As Integer, ByVal Range As Integer) As System.Drawing.Color
         Dim iColSetting As Integer
-        Dim MixedCol As System.Drawing.Color
         If (ScaleValue - MinimumValue) >= Range Or Range = 0 Then
             iColSetting = 255
         ElseIf (Range = 0) Then
@@ -19,9 +18,7 @@ Public Class DefaultColScheme
         End If
 
         iColSetting = Math.Min(Math.Max(iColSetting, 0), 255)
-        MixedCol = System.Drawing.Color.FromArgb(255 - iColSetting, iColSetting, 0)
-
-        Return (MixedCol)
+        Return (System.Drawing.Color.FromArgb(255 - iColSetting, iColSetting, 0))
     End Function
 
     Public Overrides Function GetSyncColour() As System.Drawing.Color
