@@ -117,9 +117,7 @@ Imports System.ComponentModel
             Me.Controls.Add(OuterPanel)
 
             If UsrObj.Objects(1).LogParameter IsNot Nothing Then
-                Dim lp As Parameter
-                lp = CType(UsrObj.Objects(1), Parameter)
-                lx = New ELRALIXScaleGridView(lp, UsrObj)
+                lx = New ELRALIXScaleGridView(CType(UsrObj.Objects(1), Parameter), UsrObj)
 
                 ' A table wider than tall puts its axis in a row under the data with a flat label.
                 ' Otherwise the axis is a column on the left with a rotated label.
