@@ -147,7 +147,7 @@ Public Class ELRALIXProtocol92Plus
         CommsTransList.AddTransaction(NewTrans)
 
     End Sub
-    Public Overrides Sub DoSingleByteWrite(ByRef ReadCommand As MemoryCommand)
+    Public Overrides Sub DoSingleByteWrite(ByRef WriteCommand As MemoryCommand)
         Dim LowCommandByte As Integer
         Dim HighCommandByte As Integer
         Dim NewTrans As SerialTransaction
@@ -155,7 +155,7 @@ Public Class ELRALIXProtocol92Plus
         Dim HighByte As Byte
 
         ' The RAM / IOBase range here is 0 to 5376 inclusive.
-        If ReadCommand.Address >= 0 And ReadCommand.Address <= 5376 Then
+        If WriteCommand.Address >= 0 And WriteCommand.Address <= 5376 Then
             ' Address is in RAM / IOBase area so different transmission mode is needed
             If CommsTransList.GetNextState <> 2 Then
                 ' Queued only when GetNextState is not 2. Both this transaction and the write
@@ -165,25 +165,25 @@ Public Class ELRALIXProtocol92Plus
                 CommsTransList.AddTransaction(NewTrans)
             End If
 
-            LowCommandByte = ReadCommand.Address Mod 256
-            HighCommandByte = (ReadCommand.Address - LowCommandByte) / 256
+            LowCommandByte = WriteCommand.Address Mod 256
+            HighCommandByte = (WriteCommand.Address - LowCommandByte) / 256
             LowByte = CType(LowCommandByte, Byte)
             HighByte = CType(HighCommandByte, Byte)
             NewTrans = New SerialTransaction
             ' Command 170 writes in this area, and the expected reply is the high and low address
             ' bytes followed by 1.
-            NewTrans.SetParameters(New Byte() {170, HighByte, LowByte, ReadCommand.DataValue}, New Integer() {-1, -1, +ReadCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
+            NewTrans.SetParameters(New Byte() {170, HighByte, LowByte, WriteCommand.DataValue}, New Integer() {-1, -1, +WriteCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
             CommsTransList.AddTransaction(NewTrans)
 
         Else
-            LowCommandByte = ReadCommand.Address Mod 256
-            HighCommandByte = (ReadCommand.Address - LowCommandByte) / 256
+            LowCommandByte = WriteCommand.Address Mod 256
+            HighCommandByte = (WriteCommand.Address - LowCommandByte) / 256
             LowByte = CType(LowCommandByte, Byte)
             HighByte = CType(HighCommandByte, Byte)
 
 
             ' Check for high byte mapping :
-            If ReadCommand.Address > 32767 Then
+            If WriteCommand.Address > 32767 Then
                 ' Same offset as DoSingleByteRead, e.g. 0x9000 sends 0xA0, or 0x20 on map 2.
                 HighByte += Convert.ToByte(16)
                 ' High byte map addresses
@@ -192,7 +192,7 @@ Public Class ELRALIXProtocol92Plus
 
 
             NewTrans = New SerialTransaction
-            NewTrans.SetParameters(New Byte() {58, HighByte, LowByte, ReadCommand.DataValue}, New Integer() {-1, -1, +ReadCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
+            NewTrans.SetParameters(New Byte() {58, HighByte, LowByte, WriteCommand.DataValue}, New Integer() {-1, -1, +WriteCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
             CommsTransList.AddTransaction(NewTrans)
         End If
     End Sub
@@ -329,8 +329,8 @@ Public Class ELRALIXProtocol92Plus
             Next
         End If
     End Sub
-    Public Overrides Sub DoMultiByteWrite(ByRef ReadCommand As System.Collections.Generic.List(Of MemoryCommand))
-        For Each SingleByteWrite In ReadCommand
+    Public Overrides Sub DoMultiByteWrite(ByRef WriteCommand As System.Collections.Generic.List(Of MemoryCommand))
+        For Each SingleByteWrite In WriteCommand
             DoSingleByteWrite(SingleByteWrite)
         Next
     End Sub

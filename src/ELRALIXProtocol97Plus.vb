@@ -153,7 +153,7 @@ Public Class ELRALIXProtocol97Plus
         CommsTransList.AddTransaction(NewTrans)
 
     End Sub
-    Public Overrides Sub DoSingleByteWrite(ByRef ReadCommand As MemoryCommand)
+    Public Overrides Sub DoSingleByteWrite(ByRef WriteCommand As MemoryCommand)
         Dim LowCommandByte As Integer
         Dim HighCommandByte As Integer
         Dim NewTrans As SerialTransaction
@@ -161,7 +161,7 @@ Public Class ELRALIXProtocol97Plus
         Dim HighByte As Byte
 
         ' Below 4096 (0x1000), as for reads; the low byte map starts at 4096.
-        If ReadCommand.Address >= 0 And ReadCommand.Address < 4096 Then
+        If WriteCommand.Address >= 0 And WriteCommand.Address < 4096 Then
             ' Address is in RAM / IOBase area so different transmission mode is needed
             If CommsTransList.GetNextState <> 2 Then
                 NewTrans = New SerialTransaction
@@ -171,20 +171,20 @@ Public Class ELRALIXProtocol97Plus
                 CommsTransList.AddTransaction(NewTrans)
             End If
 
-            LowCommandByte = ReadCommand.Address Mod 256
-            HighCommandByte = (ReadCommand.Address - LowCommandByte) / 256
+            LowCommandByte = WriteCommand.Address Mod 256
+            HighCommandByte = (WriteCommand.Address - LowCommandByte) / 256
             LowByte = CType(LowCommandByte, Byte)
             HighByte = CType(HighCommandByte, Byte)
             NewTrans = New SerialTransaction
-            NewTrans.SetParameters(New Byte() {170, HighByte, LowByte, ReadCommand.DataValue}, New Integer() {-1, -1, +ReadCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
+            NewTrans.SetParameters(New Byte() {170, HighByte, LowByte, WriteCommand.DataValue}, New Integer() {-1, -1, +WriteCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
             CommsTransList.AddTransaction(NewTrans)
         Else
-            LowCommandByte = ReadCommand.Address Mod 256
-            HighCommandByte = (ReadCommand.Address - LowCommandByte) / 256
+            LowCommandByte = WriteCommand.Address Mod 256
+            HighCommandByte = (WriteCommand.Address - LowCommandByte) / 256
             LowByte = CType(LowCommandByte, Byte)
             HighByte = CType(HighCommandByte, Byte)
 
-            If ReadCommand.Address >= 4096 And ReadCommand.Address <= 12287 Then
+            If WriteCommand.Address >= 4096 And WriteCommand.Address <= 12287 Then
                 ' Unlike the read paths, the map offset is applied only when
                 ' ECUHardware.CurrentMap is False.
                 If ECUHardware.CurrentMap = False Then
@@ -197,17 +197,17 @@ Public Class ELRALIXProtocol97Plus
 
                 NewTrans = New SerialTransaction
                 ' Writes here carry five bytes, with a 0 before the data value.
-                NewTrans.SetParameters(New Byte() {58, HighByte, LowByte, 0, ReadCommand.DataValue}, New Integer() {-1, -1, +ReadCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
+                NewTrans.SetParameters(New Byte() {58, HighByte, LowByte, 0, WriteCommand.DataValue}, New Integer() {-1, -1, +WriteCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
                 NewTrans.AddAltSync(New Byte() {255, 165, 2}, SerialTransaction.CheckSyncResult.SyncPinError)
                 CommsTransList.AddTransaction(NewTrans)
 
                 ' it is high byte multiplier - standard address
-            ElseIf ReadCommand.Address >= &H4000 And ReadCommand.Address <= &HFFFF Then
+            ElseIf WriteCommand.Address >= &H4000 And WriteCommand.Address <= &HFFFF Then
                 ' Writes from 0x4000 to 0xFFFF send the raw address. Addresses from 0x3000 to
                 ' 0x3FFF, and those above 0xFFFF, match neither branch, so nothing is queued for
                 ' them.
                 NewTrans = New SerialTransaction
-                NewTrans.SetParameters(New Byte() {58, HighByte, LowByte, 0, ReadCommand.DataValue}, New Integer() {-1, -1, +ReadCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
+                NewTrans.SetParameters(New Byte() {58, HighByte, LowByte, 0, WriteCommand.DataValue}, New Integer() {-1, -1, +WriteCommand.Address}, New Byte() {HighByte, LowByte, 1}, 2, 500, False, 0)
                 NewTrans.AddAltSync(New Byte() {255, 165, 2}, SerialTransaction.CheckSyncResult.SyncPinError)
                 CommsTransList.AddTransaction(NewTrans)
 
@@ -346,8 +346,8 @@ Public Class ELRALIXProtocol97Plus
             Next
         End If
     End Sub
-    Public Overrides Sub DoMultiByteWrite(ByRef ReadCommand As System.Collections.Generic.List(Of MemoryCommand))
-        For Each SingleByteWrite In ReadCommand
+    Public Overrides Sub DoMultiByteWrite(ByRef WriteCommand As System.Collections.Generic.List(Of MemoryCommand))
+        For Each SingleByteWrite In WriteCommand
             DoSingleByteWrite(SingleByteWrite)
         Next
     End Sub

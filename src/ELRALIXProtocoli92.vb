@@ -93,9 +93,9 @@ Public Class ELRALIXProtocoli92
     Public Overrides Sub GetTableLogData()
         GetELRALIXModeGoing()
     End Sub
-    Public Overrides Sub DoSingleByteWrite(ByRef ReadCommand As MemoryCommand)
+    Public Overrides Sub DoSingleByteWrite(ByRef WriteCommand As MemoryCommand)
 
-        Dim ActualAddress As Integer = ReadCommand.Address
+        Dim ActualAddress As Integer = WriteCommand.Address
 
         ' Only two ranges are written: 0 to &H14FF through the &HAA command and &H8000 to &H17FFF
         ' through the special mode. Any other address queues nothing.
@@ -119,7 +119,7 @@ Public Class ELRALIXProtocoli92
             Dim LowAddress As Byte = LowByte
             Dim NewTransaction As New SerialTransaction
             NewTransaction.SetParameters( _
-                 {&HAA, HighAddress, LowAddress, ReadCommand.DataValue}, _
+                 {&HAA, HighAddress, LowAddress, WriteCommand.DataValue}, _
                  {-1, -1, ActualAddress}, _
                  {HighAddress, LowAddress, 1}, _
                  2, 500)
@@ -144,24 +144,24 @@ Public Class ELRALIXProtocoli92
                 'Continue writing to the ELRALIX Address we already have
                 Dim TempTransaction As New SerialTransaction
                 'Local Write command 1 byte
-                TempTransaction.SetParameters({&HA5, &H12, &H0, ReadCommand.DataValue}, {-1, -2, -2}, {&HA9, &H1, &H1}, 3, 500, True)
-                TempTransaction.AddSpecialReport(ActualAddress, ReadCommand.DataValue, 1)
+                TempTransaction.SetParameters({&HA5, &H12, &H0, WriteCommand.DataValue}, {-1, -2, -2}, {&HA9, &H1, &H1}, 3, 500, True)
+                TempTransaction.AddSpecialReport(ActualAddress, WriteCommand.DataValue, 1)
                 CommsTransList.AddTransaction(TempTransaction)
             Else
                 'Continue writing to the ELRALIX Address we already have
                 Dim TempTransaction As New SerialTransaction
                 'Local Write command 1 byte
-                TempTransaction.SetParameters({&HA5, &H22, ReadCommand.DataValue, &H0}, {-1, -2, -2}, {&HA9, &H1, &H1}, 3, 500, True)
-                TempTransaction.AddSpecialReport(ActualAddress, ReadCommand.DataValue, 1)
+                TempTransaction.SetParameters({&HA5, &H22, WriteCommand.DataValue, &H0}, {-1, -2, -2}, {&HA9, &H1, &H1}, 3, 500, True)
+                TempTransaction.AddSpecialReport(ActualAddress, WriteCommand.DataValue, 1)
                 CommsTransList.AddTransaction(TempTransaction)
             End If
         End If
 
     End Sub
-    Public Overrides Sub DoMultiByteWrite(ByRef ReadCommand As System.Collections.Generic.List(Of MELTADOR.MemoryCommand))
+    Public Overrides Sub DoMultiByteWrite(ByRef WriteCommand As System.Collections.Generic.List(Of MELTADOR.MemoryCommand))
 
         ' Each byte is written separately, so each one may queue its own mode entry and latch.
-        For Each Command As MemoryCommand In ReadCommand
+        For Each Command As MemoryCommand In WriteCommand
             DoSingleByteWrite(Command)
         Next
     End Sub

@@ -340,7 +340,7 @@ Public Class FTSerialProtocol
         CommsTransList.AddTransaction(TblTrans)
     End Sub
 
-    Public Overridable Sub DoSingleByteWrite(ByRef ReadCommand As MemoryCommand)
+    Public Overridable Sub DoSingleByteWrite(ByRef WriteCommand As MemoryCommand)
 
     End Sub
 
@@ -348,7 +348,7 @@ Public Class FTSerialProtocol
 
     End Sub
 
-    Public Overridable Sub DoMultiByteWrite(ByRef ReadCommand As List(Of MemoryCommand))
+    Public Overridable Sub DoMultiByteWrite(ByRef WriteCommand As List(Of MemoryCommand))
 
     End Sub
 

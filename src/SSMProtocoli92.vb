@@ -69,13 +69,13 @@ Public Class SSMProtocoli92
         Exit Sub
     End Sub
 
-    Public Overrides Sub DoSingleByteWrite(ByRef ReadCommand As MemoryCommand)
+    Public Overrides Sub DoSingleByteWrite(ByRef WriteCommand As MemoryCommand)
         ' Writes outside 4096 to 5375 are dropped without error.
-        If ReadCommand.Address < 4096 Then
+        If WriteCommand.Address < 4096 Then
             Exit Sub
         End If
 
-        If ReadCommand.Address > 5375 Then
+        If WriteCommand.Address > 5375 Then
             Exit Sub
         End If
 
@@ -91,16 +91,16 @@ Public Class SSMProtocoli92
             CommsTransList.AddTransaction(WriteRomID)
         End If
 
-        Dim LSByte As Int32 = ReadCommand.Address Mod 256
-        Dim MSByte As Int32 = CInt(((ReadCommand.Address - LSByte) / 256))
+        Dim LSByte As Int32 = WriteCommand.Address Mod 256
+        Dim MSByte As Int32 = CInt(((WriteCommand.Address - LSByte) / 256))
 
         Dim lb As Byte = CByte(LSByte)
         Dim mb As Byte = CByte(MSByte)
 
         Dim WriteTran As New SerialTransaction
 
-        WriteTran.SetParameters(New Byte() {&HAA, mb, lb, ReadCommand.DataValue}, _
-            New Int32() {-1, -1, ReadCommand.Address}, _
+        WriteTran.SetParameters(New Byte() {&HAA, mb, lb, WriteCommand.DataValue}, _
+            New Int32() {-1, -1, WriteCommand.Address}, _
             New Byte() {mb, lb, 1}, 2, 500)
 
         CommsTransList.AddTransaction(WriteTran)
@@ -111,8 +111,8 @@ Public Class SSMProtocoli92
             DoSingleByteRead(subcommand)
         Next
     End Sub
-    Public Overrides Sub DoMultiByteWrite(ByRef ReadCommand As List(Of MemoryCommand))
-        For Each subcommand As MemoryCommand In ReadCommand
+    Public Overrides Sub DoMultiByteWrite(ByRef WriteCommand As List(Of MemoryCommand))
+        For Each subcommand As MemoryCommand In WriteCommand
             DoSingleByteWrite(subcommand)
         Next
 

@@ -66,13 +66,13 @@ Public Class SSMProtocoli97
         Exit Sub
     End Sub
 
-    Public Overrides Sub DoSingleByteWrite(ByRef ReadCommand As MemoryCommand)
+    Public Overrides Sub DoSingleByteWrite(ByRef WriteCommand As MemoryCommand)
         ' Only addresses 0 to 4097 are written, and others are dropped without error.
-        If ReadCommand.Address < 0 Then
+        If WriteCommand.Address < 0 Then
             Exit Sub
         End If
 
-        If ReadCommand.Address > 4097 Then
+        If WriteCommand.Address > 4097 Then
             Exit Sub
         End If
 
@@ -85,16 +85,16 @@ Public Class SSMProtocoli97
             CommsTransList.AddTransaction(WriteRomID)
         End If
 
-        Dim LSByte As Int32 = ReadCommand.Address Mod 256
-        Dim MSByte As Int32 = CInt(((ReadCommand.Address - LSByte) / 256))
+        Dim LSByte As Int32 = WriteCommand.Address Mod 256
+        Dim MSByte As Int32 = CInt(((WriteCommand.Address - LSByte) / 256))
 
         Dim lb As Byte = CByte(LSByte)
         Dim mb As Byte = CByte(MSByte)
 
         Dim WriteTran As New SerialTransaction
 
-        WriteTran.SetParameters(New Byte() {&HAA, mb, lb, ReadCommand.DataValue}, _
-            New Int32() {-1, -1, ReadCommand.Address}, _
+        WriteTran.SetParameters(New Byte() {&HAA, mb, lb, WriteCommand.DataValue}, _
+            New Int32() {-1, -1, WriteCommand.Address}, _
             New Byte() {mb, lb, 1}, 2, 500)
 
         CommsTransList.AddTransaction(WriteTran)
@@ -194,8 +194,8 @@ Public Class SSMProtocoli97
             Next
         End If
     End Sub
-    Public Overrides Sub DoMultiByteWrite(ByRef ReadCommand As List(Of MemoryCommand))
-        For Each subcommand As MemoryCommand In ReadCommand
+    Public Overrides Sub DoMultiByteWrite(ByRef WriteCommand As List(Of MemoryCommand))
+        For Each subcommand As MemoryCommand In WriteCommand
             DoSingleByteWrite(subcommand)
         Next
 
