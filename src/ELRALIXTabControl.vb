@@ -25,7 +25,7 @@ Partial Public Class ELRALIXTabControl
         For i As Integer = 0 To open_forms.Length - 1
 
             open_form = open_forms(i)
-            If open_form.GetType.Name.ToString = _
+            If open_form.GetType.Name = _
                             "ELRALIXLogView" Then
                 open_form.Visible = False
             Else
